@@ -277,8 +277,8 @@ Partial Class AskMobil
 
         DISABLE_Request_from = CCN_Melremex_DISABLES
         DISABLE_Request_from2 = CCN_Melremex_DISABLES2
-        ReDim DISABLE_Request_from3(5)
-        ReDim DISABLE_Request_from4(5)
+        ReDim DISABLE_Request_from3(11)
+        ReDim DISABLE_Request_from4(11)
         CHK_COMBO_LIST2_Fill_DescrOfVERSIONS()
     End Sub
     Private Sub CKCOMBO_LIST2_Fill_DescrOfVERSIONS_CRC_Melremex()
@@ -290,8 +290,8 @@ Partial Class AskMobil
 
         DISABLE_Request_from = CRC_Melremex_DISABLES
         DISABLE_Request_from2 = CRC_Melremex_DISABLES2
-        ReDim DISABLE_Request_from3(5)
-        ReDim DISABLE_Request_from4(5)
+        ReDim DISABLE_Request_from3(12)
+        ReDim DISABLE_Request_from4(12)
         CHK_COMBO_LIST2_Fill_DescrOfVERSIONS()
     End Sub
 

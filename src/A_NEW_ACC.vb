@@ -41,6 +41,7 @@ Module A_NEW_ACC
     Public NEW_ACC_MODELDESCR As String
     Private theSheet As Sheet
     Private Worksheet_Part As WorksheetPart
+    Private Shared_String_Array() As String     ' THE SHARED STRINGS OF ELLELIA.XLSX ITSELF
 
     Public Sub NEW_ACC_XLSX_ACC_SHEET_PARMS()
         If (Utils.IS_SK() Or Utils.IS_SKECM) And Utils.IsUser("FAIR") Then
@@ -112,7 +113,7 @@ Module A_NEW_ACC
         End If
         ' These checks are independent, so the last matching one sets the sheet name. If none
         ' match, the name keeps its previous value.
-        If Utils.IS_CFF_ECM Then
+        If Utils.IS_CFF_ECM Or Utils.IS_CFR Then
             NEW_ACC_XLS_SHEET_NAME = "ACC CFF"
         End If
         If Utils.IS_SKJECM Then
@@ -163,6 +164,7 @@ Module A_NEW_ACC
             Dim resName As String = "PELNEDOR.ellelia.xlsx"
             Dim resStream As Stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(resName)
             NEW_ACC_XLSX_document = SpreadsheetDocument.Open(resStream, False)
+            Shared_String_Array = NEW_ACC_XLSX_document.WorkbookPart.SharedStringTablePart.SharedStringTable.Elements(Of SharedStringItem).Select(Function(x) x.InnerText).ToArray
         End If
         NEW_ACC_Workbook_Part = NEW_ACC_XLSX_document.WorkbookPart
 

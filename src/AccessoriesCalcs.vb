@@ -1143,8 +1143,8 @@ InsertAuto:
                         End If
                     End If
 
-                    WK_MAG = Trim(NEW_ACC_low_case_list(acc_row)(_Col_MAG_CODE_SAB))
-                    WK_ALFA_SIGLA = Trim(NEW_ACC_low_case_list(acc_row)(_Col_ALFA_SIGLA_SAB))
+                    WK_MAG = Trim(NEW_ACC_low_case_list(acc_row)(_Col_MAG_CODE_ELLELIA))
+                    WK_ALFA_SIGLA = Trim(NEW_ACC_low_case_list(acc_row)(_Col_ALFA_SIGLA_ELLELIA))
                     WK_Descr = Trim(NEW_ACC_low_case_list(acc_row)(_Col_DESCR))
                     Acc_Price_ = Val(NEW_ACC_low_case_list(acc_row)(_Col_Price))
 
@@ -1317,5 +1317,13 @@ EXIT_Next_line_Acc_row:
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' True for the series whose accessories come from ellelia.xlsx (OPENXML_FillData_NEW), the
+    ''' ones MainProg.ASKACSORIES shows with AccGrid_NEW.
+    ''' </summary>
+    Public Function IS_NEW_ACC() As Boolean
+        Return IS_CRSL() Or IS_CRSL_ECM() Or IS_MTL_ECM() Or IS_CFR() Or IS_CFF_ECM() Or IS_SKJECM() Or ((IS_SK() Or IS_SKECM()) And IsUser("FAIR"))
+    End Function
 
 End Module

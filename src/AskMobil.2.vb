@@ -45,6 +45,8 @@ Partial Friend Class AskMobil
 #Region " windows and objects handeling "
     Public Sub New()
         InitializeComponent()
+        ' BACK LEAVES ONLY THROUGH ITS CLICK (SETREQNEXTSTEP 2), NOT WITH PRESSEDKEY STILL 31111.
+        CmdBack.DialogResult = System.Windows.Forms.DialogResult.None
         ' Layout is suspended around New2, so the controls it adds or resizes cause one layout
         ' pass at ResumeLayout instead of one per change.
         Me.SuspendLayout()

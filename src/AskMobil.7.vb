@@ -271,7 +271,7 @@ Partial Friend Class AskMobil
 
 				If lst(ValueProva).Enabled Then : lst(ValueProva).SelectedIndex = ValueSign
 				Else
-					lst(ValueProva).Enabled = True : lst(ValueProva).SelectedIndex = 1 : lst(ValueProva).Enabled = False
+					lst(ValueProva).Enabled = True : lst(ValueProva).SelectedIndex = ValueSign : lst(ValueProva).Enabled = False
 				End If
 			Else
 				' Without a noise list, no noise limit value is stored.

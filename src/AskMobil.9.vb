@@ -25,9 +25,6 @@ Partial Friend Class AskMobil
 
 #End Region
 
-#Region "Declaration GetForegroundWindow of a WIN"
-    Private Declare Function GetForegroundWindow Lib "user32" () As Integer
-#End Region
 
 
 #Region "Checked Combobox Handles"

@@ -84,27 +84,6 @@ Partial Class AskMobil
 	Dim H_gap As Single	 'Orizontal gap
 	Dim NumOfMobilInput As Int16
 
-	Dim idxPosizNam As Int16
-	Dim idxNumUnit As Int16
-	Dim idxEsecuz As Int16
-	Dim idxFanType As Int16
-	Dim idxMotorType As Int16
-	Dim idxNumOfCoils As Int16
-	Dim idxQualiFun As Int16
-	Dim idxResaMax As Int16
-	Dim idxSpeed As Int16
-	Dim idxResaMaxModel As Int16
-	Dim idxCoilOption As Int16
-	Dim idxPowerDat0 As Int16
-	Dim idxStartThirdFrame As Int16
-	Dim idxPowerDat As Int16
-	Dim idxWaterDat As Int16
-	Dim idxMaxNoiseLevel As Int16
-	Dim idxGlycolDat As Int16
-	Dim idxExtPress As Int16
-	Dim idxAirDat As Int16
-	Dim idxDatAzzer As Int16
-	Dim LastInput As Int16
 
 	Dim lblPosizNam As String
 	Dim lblNumUnit As String

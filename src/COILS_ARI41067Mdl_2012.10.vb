@@ -264,7 +264,7 @@ Partial Module COILS_ARI41067Mdl_2012
             ARI.Dati.FluidoInt = "1"c
         ElseIf InData.FunctionType = 2 Then
             'SteamCoil
-            B = 5
+            B = IIf(InData.FluidNum > 1, InData.FluidNum + 5, 5)
             ' 5 + 48 yields the character "5".
             ARI.Dati.FluidoInt = Chr(B + 48)
 

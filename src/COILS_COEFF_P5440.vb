@@ -78,13 +78,13 @@ Module COILS_COEFF_P5440
         Next
         If r1 = r2 Then
             del = 0 : FR = 1
-        ElseIf NR > r2 Then
+        ElseIf ARI.NR > r2 Then
             ' Interpolates between the 2-row (del = 1 → index 2) and 6-row (index 3) tables.
             ' Example: NR = 4 gives FR = (4 - 6) / (2 - 6) = 0.5. FR weights the lower-row table.
-            del = 1 : FR = (NR - R3) / (r2 - R3)
+            del = 1 : FR = (ARI.NR - R3) / (r2 - R3)
         Else
             ' Between the 1-row and 2-row tables. Example: NR = 1.5 gives FR = 0.5.
-            del = 0 : FR = (NR - r2) / (r1 - r2)
+            del = 0 : FR = (ARI.NR - r2) / (r1 - r2)
         End If
 
         ' This check keeps the division below from running when both spacings match to 0.1.
@@ -93,7 +93,7 @@ Module COILS_COEFF_P5440
         Else
             ' FP weights the tighter spacing P1. Example: steel, FinSpac 4, P1 2.5, P2 5 gives FP
             ' = 0.4, so the result is 40% of the P1 table and 60% of the P2 table.
-            FP = (FinSpac - P2) / (P1 - P2)
+            FP = (ARI.FinSpac - P2) / (P1 - P2)
         End If
 
         ' Clamping means rows and spacings outside the tabulated range take the nearest table

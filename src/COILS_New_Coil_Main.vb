@@ -480,6 +480,7 @@ Module COILS_New_Coil_Main
 
         ' Codes 13 and 14 share geometry 13 but differ in tube material and thickness. All other
         ' codes keep the thinner default tube, and IBI uses 25 per tube instead of 54.
+        InData.FixedCOILGEOM = 0
         If CalcH2OOttim = 5 Then InData.FixedCOILGEOM = 11
         If CalcH2OOttim = 8 Then InData.FixedCOILGEOM = 12
         If CalcH2OOttim = 13 Then InData.FixedCOILGEOM = 13
@@ -623,7 +624,7 @@ Module COILS_New_Coil_Main
         OutData.er = ""
         OutData.Info1 = ""
         ARI.PERM.User = "GARLAVIA"
-        GARLAVIA(InData, OutData)
+        Faco(InData, OutData)
         ' An error text beginning with "WARNING", in any case, still lets the results be used. Any
         ' other non-empty text zeroes P and PSE and leaves dpw, TU, QW and LeavingAirTemp
         ' untouched.

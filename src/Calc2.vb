@@ -271,6 +271,8 @@ Module Calc2
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
             DoMsgBox(ex.ToString(), 30000)
+        Finally
+            Unload_PROGRESS_OF_CALC()
         End Try
     End Sub
 
@@ -402,6 +404,7 @@ Module Calc2
             Dim ftf As Integer
             ftf = inp(ActualPos).QualiFun
 
+            If Parm.PressedKey = 10 Then Return calc_exit.ControlloDati
             ControlloDati()
             ' A data error shows the message and sets Parm.PressedKey = 10 through ErMesg. ExeCalc
             ' tests that flag after each pass and stops.
@@ -523,6 +526,7 @@ Salta11:
         Catch ex As Exception
             FANCOIL_SELECTION_ERROR_CODE = 54
             DoMsgBox(ex.ToString(), 30000)
+            OneModelCalc = calc_exit.CoilCalc
         End Try
     End Function
     Private Function OneModelCalc_dBA() As Boolean

@@ -8,7 +8,6 @@ Imports System.Drawing.Drawing2D
 Imports System.Drawing.Printing
 Imports SpreadsheetLight.Drawing
 Imports SpreadsheetLight.SLDocument
-Imports DocumentFormat.OpenXml.Spreadsheet
 Imports DocumentFormat.OpenXml
 Imports System.Reflection
 Imports System.Windows.Forms.DataVisualization
@@ -128,7 +127,7 @@ Partial Class CalcGrid
 
 
         Dim ven As Bitmap = New Bitmap(stream)
-        File_Path = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\" & "LOGO.jpg"
+        File_Path = Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "LOGO.jpg")
 
         ven.Save(File_Path, System.Drawing.Imaging.ImageFormat.Jpeg)
 
@@ -542,7 +541,7 @@ Partial Class CalcGrid
             grd.Columns(i).CellTemplate = Cel
         Next
         For i = 0 To grd.ColumnCount - 1
-            grd.Columns(i).Width = Col_Wid(i)
+            grd.Columns(i).Width = Max(Col_Wid(i), grd.Columns(i).MinimumWidth)
             ' Widths that scale below 1, which includes all zero weights, hide the column.
             If Col_Wid(i) < 1 Then
                 grd.Columns(i).Visible = False

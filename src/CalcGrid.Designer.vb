@@ -334,7 +334,7 @@ Partial Class CalcGrid
         Me.Cmd_Diagram.TabIndex = 31
         Me.Cmd_Diagram.TabStop = False
         Me.Cmd_Diagram.Text = "Chart"
-        Me.ToolTip1.SetToolTip(Me.Cmd_Diagram, "Exit")
+        Me.ToolTip1.SetToolTip(Me.Cmd_Diagram, "Chart")
         Me.Cmd_Diagram.UseVisualStyleBackColor = False
         Me.Cmd_Diagram.Visible = False
         '

@@ -129,7 +129,7 @@ Public Class CalcGrid_Chart
         SetChartParameters()
 
         Try
-            ErMesg = ""
+            ARI.ErMesg = ""
 
             CHRT.Annotations.Clear()
             ' assi X orizz.
@@ -915,8 +915,9 @@ Public Class CalcGrid_Chart
                 Dim X2, X1 As Single
                 Dim Y2, Y1 As Single
 
-                ' P1 must be at least 1 because point P1 - 1 is read. With P1 = 0 the read throws,
-                ' the Catch shows the message, and no label is drawn for this series.
+                ' P1 must be at least 1 because point P1 - 1 is read, so a label placed at point 0
+                ' (a curve of two points) starts at point 1.
+                If P1 < 1 Then P1 = 1
                 X1 = Data_Points_pix(Ser_idx)(P1).X
                 X2 = Data_Points_pix(Ser_idx)(P1 - 1).X
 
@@ -1158,7 +1159,10 @@ Public Class CalcGrid_Chart
 
         Dim objPDF As New Process()
         objPDF.StartInfo = New ProcessStartInfo(FileName)
-        objPDF.Start()
+        Try
+            objPDF.Start()
+        Catch ex As Exception
+        End Try
 
     End Sub
 
@@ -1212,9 +1216,9 @@ Public Class CalcGrid_Chart
 
         Dim mStream As MemoryStream = Nothing
         Using ms = New MemoryStream
-            ' The EMF renders the chart again as vectors, and it is rasterised below. GetBuffer
+            ' A PNG (Mono cannot record an EMF) renders the chart again, enlarged below. GetBuffer
             ' hands over the underlying array, so mStream stays readable after ms is disposed.
-            chart1.SaveImage(ms, ChartImageFormat.Emf)
+            chart1.SaveImage(ms, ChartImageFormat.Png)
 
             mStream = New System.IO.MemoryStream(ms.GetBuffer())
         End Using
@@ -1227,7 +1231,7 @@ Public Class CalcGrid_Chart
         ' Draw the adjusted image onto PDF.
 
 
-        Using meta = New System.Drawing.Imaging.Metafile(mStream)
+        Using meta = Image.FromStream(mStream)
             ' The bitmap is the metafile size times Resolution_Multiplier, and DrawImage stretches
             ' the whole metafile into it. Example: 998 x 663 at 4 gives 3992 x 2652 px.
             Using img As Image = New Drawing.Bitmap(CInt(meta.Width * Resolution_Multiplier), CInt(meta.Height * Resolution_Multiplier))

@@ -106,7 +106,7 @@ Public Class CalcGrid_DPW_Chart
         Dim points()() As System.Drawing.PointF
         Dim pt_count As Integer
         Try
-            ErMesg = ""
+            ARI.ErMesg = ""
             ' pulisci tutto
             CHRT.Annotations.Clear()
             ' assegna i titoli agli assi

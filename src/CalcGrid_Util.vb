@@ -116,10 +116,8 @@ Module CalcGrid_Util
             CCols.ThrowDistance = I : I = I + 1
             CCols.motorW = I : I = I + 1
         End If
-        ' DIMENSION is counted after every other column, and only for this user.
-        If IsUser("CARRIER") Then
-            CCols.DIMENSION = I : I = I + 1
-        End If
+        ' DIMENSION is counted after every other column; COLUMN_WIDS shows it for CARRIER only.
+        CCols.DIMENSION = I : I = I + 1
         LastTxts = I - 1
     End Sub
     ''' <summary>

@@ -360,13 +360,6 @@ P01:	FrameParm(53)
 
 		FileClose(1)
 
-		If IsUser("MELREMEX") Then
-			If PROJECT_FORMAT_VERSION < 11 Then
-				Initialize_AccSelected3(inp(Nun))
-				If Nun = 1 Then MsgBox("CHECK ALL INPUT DATA:" & vbCr & "DATA WERE SAVED WITH AN OUT-OF-DATE VERSION OF PROGRAM")
-			End If
-		End If
-
 		' The warning is collected across positions so it is shown only once.
 		If Msg Then MsgBox("CHECK ACCESSORIES INPUT DATA for WFS-WFE units:" & vbCr & "DATA WERE SAVED WITH AN OUT-OF-DATE VERSION OF PROGRAM")
 

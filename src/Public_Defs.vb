@@ -152,6 +152,31 @@ Module PUBLIC_DEFS
 
     Public CRSL_ECM_MaxNumOfSpeeds As Int16 '7 ' Se va cambiato occorre cambiare anche NetSK.mdb creandone uno nuovo a partire da StartupSK.mdb  ed in ARC.ini
     Public CRSL_ECM_FullNumOfSpeeds As Int16 '7 ' Se va cambiato occorre cambiare anche NetSK.mdb creandone uno nuovo a partire da StartupSK.mdb  ed in ARC.ini
+    Public MTL_ECM_MaxNumOfSpeeds As Int16
+    Public MTL_ECM_FullNumOfSpeeds As Int16
+
+    ' STANDARD SPEEDS, VOLT STEPS AND SOUND TABLES FILLED BY WTAB_DATITEC2 (INDEXES AS THE LOADERS WRITE THEM).
+    ' THE ECM VOLT LISTS HOLD THE CONTROL VOLTAGES OF THE SPEED TABLES, FROM INDEX 1; EVERY STANDARD
+    ' SPEED VOLTAGE THE LOADERS LOOK UP WITH ARRAY.INDEXOF MUST BE IN THEM.
+    Public CRSL_ECM_VOLT() As Single = {0, 1, 1.5, 2, 2.5, 3, 3.5, 4, 4.5, 5, 5.5, 6, 6.5, 7, 7.5, 8, 8.5, 9, 9.5, 10}
+    Public MTL_ECM_VOLT() As Single = {0, 1, 1.5, 2, 2.5, 3, 3.5, 4, 4.5, 5, 5.5, 6, 6.5, 7, 7.5, 8, 9, 10} '17 STEPS, AS THE MTL_ECM2 TABLES
+    Public CRSL_ECM_VOLTS_3_SPEEDS(,) As Single = {{4, 6, 8}, {4.5, 6.5, 8.5}, {5, 7, 9}, {5.5, 7.5, 10}}
+    Public CRSL_ECM_standard_speed5(5), CRSL_ECM_standard_speed10(10), CRSL_ECM_standard_speed3(4, 3) As Short
+    Public MTL_ECM_standard_speed5(5), MTL_ECM_standard_speed10(10), MTL_ECM_standard_speed3(5, 3) As Short
+    Public CRS_ECM_VOLT() As Single
+    Public CRS_ECM_standard_speed5(5), CRS_ECM_standard_speed3(3, 3) As Short
+    Public CRC_STD_speed(9, 3), CVP_standard_speed(4, 3) As Single
+    Public CRT_standard_speed(3), CRS_standard_speed(4, 3) As Short
+    Public CCN_standard_speed(3, 3, 6), CCN_special_speed(3, 3, 6) As Single 'SPEED, SIZE, COIL
+    Public SK_ECM_3SPEEDS_VOLTS(3), CCN_ECM_5SPEEDS_VOLTS(5) As Single
+    Public CRS_ECM_NoiseRating(3, 19), CRS_ECM_NoiseCriteria(3, 19) As Single
+    Public dBA_MTO_EXT_PRESS(17), dBA_CRS_ECM_EXT_PRESS(11) As Short
+    Public dBA_MTO_out(7, 5, 17), dBA_MTO_in(7, 5, 17), dBA_MTO_global(7, 5, 17) As Short
+    Public dBA_CRSO_out(4, 5, 8), dBA_CRSO_in(4, 5, 8), dBA_CRSO_global(4, 5, 8) As Short
+    Public dBA_CRS_ECM_out(3, 19, 11), dBA_CRS_ECM_in(3, 19, 11), dBA_CRS_ECM_global(3, 19, 11) As Single
+    Public dBA_CRSL_out(7, 5, 8), dBA_CRSL_in(7, 5, 8), dBA_CRSL_global(7, 5, 8) As Single
+    Public dBA_CRSL_ECM_out(,,), dBA_CRSL_ECM_in(,,), dBA_CRSL_ECM_global(,,), m3h_CRSL_ECM(,,) As Single
+    Public dBA_MTL_ECM_out(5, 17, 12), dBA_MTL_ECM_in(5, 17, 12), dBA_MTL_ECM_global(5, 17, 12), m3h_MTL_ECM(5, 17, 12) As Single
 
     Public NumOfMobilInputSK As Int16
     Public NumOfMobilInputSKJ_ECM As Int16
@@ -749,6 +774,7 @@ Module PUBLIC_DEFS
             ReDim SP(8)
             ReDim FattPressEstKw(3)
             ReDim FattPressEstM3(3)
+            FattPressEstM3 = New Single() {1, 1, 1, 1}
             DIMENSION = ""
 
         End Sub
@@ -1674,9 +1700,9 @@ Module PUBLIC_DEFS
     Public Sconto As Single
     Public TOL As Single
     Public TO1 As Single
-    Public F860 As Single ' fattore di correzione x Celsius
-    Public F10 As Single 'fattore di correzione x altitudini
-    Public F3600 As Single ' fattore di correzione x portate
+    Public F860 As Single = 0.86 ' fattore di correzione x Celsius
+    Public F10 As Single = 9.81 'fattore di correzione x altitudini
+    Public F3600 As Single = 3600 ' fattore di correzione x portate
     Public FattPrezzo As Single ' messa in evidenza del fattore p prezzo
     Public FattPrezz1 As Single
     Public FattPrezz2 As Single

@@ -476,12 +476,12 @@ Module Utils
         If IsUser("JALRAREL") Then
             U_Idx = PriceIndex.PREZZO_Jalrarel
         ElseIf IsUser("ROCA") Then
-            U_Idx = PriceIndex.PREZZO_roca
+            U_Idx = PriceIndex.PREZZO_rensanex
         ElseIf IsUser("FAIR") Then
             U_Idx = PriceIndex.PREZZO_FAIR
         ElseIf IsUser("SYROTOR") Then
             If CURRENCY_CODE = 1 Then
-                U_Idx = PriceIndex.PREZZO_roca
+                U_Idx = PriceIndex.PREZZO_rensanex
             Else
                 U_Idx = PriceIndex.PREZZO_FAIR
             End If
@@ -1281,9 +1281,9 @@ Skip_N_Models:  'continue
 
         ElseIf IsUser("GARRINIX") Then
             If IS_SK() Then    '2=FAN ONLY,=MODBOARD+FAN    '8/15/2005
-                rSK = Exec(eser).SKCode0VTERRA & Exec(eser).SKCode
+                rSK = Exec(eser).SKCode0SYVIVIA & Exec(eser).SKCode
             Else
-                rSK = Exec(eser).SK_ECMCode0VTERRA & Exec(eser).SK_ECMCode
+                rSK = Exec(eser).SK_ECMCode0SYVIVIA & Exec(eser).SK_ECMCode
             End If
             SizeName = SizeName & rSK
             Exit Sub
@@ -2386,86 +2386,86 @@ Salta_modello:
 
 
     Public Function IS_CRC() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRC
+        Return inp(ActualPos).FanType = srs.CRC
     End Function
 
     Public Function IS_CRC_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRC_ECM
+        Return inp(ActualPos).FanType = srs.CRC_ECM
     End Function
 
     Public Function IS_CRT() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRT
+        Return inp(ActualPos).FanType = srs.CRT
     End Function
 
     Public Function IS_CRR() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRR
+        Return inp(ActualPos).FanType = srs.CRR
     End Function
 
     Public Function IS_CFR() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CFR
+        Return inp(ActualPos).FanType = srs.CFR
     End Function
 
     Public Function IS_CFF_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CFR_ECM
+        Return inp(ActualPos).FanType = srs.CFF_ECM
     End Function
 
     Public Function IS_CRR_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRR_ECM
+        Return inp(ActualPos).FanType = srs.CRR_ECM
     End Function
 
     Public Function IS_CRSO() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRSO
+        Return inp(ActualPos).FanType = srs.CRSO
     End Function
     Public Function IS_CRSL() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRSL
+        Return inp(ActualPos).FanType = srs.CRSL
     End Function
     Public Function IS_SK() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.SK
+        Return inp(ActualPos).FanType = srs.SK
     End Function
     Public Function IS_CCN() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CCN
+        Return inp(ActualPos).FanType = srs.CCN
     End Function
     Public Function IS_CVP() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CVP
+        Return inp(ActualPos).FanType = srs.CVP
     End Function
     Public Function IS_CVP_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CVP_ECM
+        Return inp(ActualPos).FanType = srs.CVP_ECM
     End Function
     Public Function IS_CRTECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRTECM
+        Return inp(ActualPos).FanType = srs.CRTECM
     End Function
     Public Function IS_CRS_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRS_ECM
+        Return inp(ActualPos).FanType = srs.CRS_ECM
     End Function
     Public Function IS_CRSL_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CRSL_ECM
+        Return inp(ActualPos).FanType = srs.CRSL_ECM
     End Function
     Public Function IS_CCN_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.CCN_ECM
+        Return inp(ActualPos).FanType = srs.CCN_ECM
     End Function
     Public Function IS_MTL() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.MTL
+        Return inp(ActualPos).FanType = srs.MTL
     End Function
     Public Function IS_MTL_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.MTL_ECM
+        Return inp(ActualPos).FanType = srs.MTL_ECM
     End Function
     Public Function IS_SKECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.SKECM
+        Return inp(ActualPos).FanType = srs.SKECM
     End Function
     Public Function IS_SKJECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.SKJECM
+        Return inp(ActualPos).FanType = srs.SKJ_ECM
     End Function
     Public Function IS_ATLAS() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.ATLAS
+        Return inp(ActualPos).FanType = srs.ATLAS
     End Function
     Public Function IS_ATLAS_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.ATLAS_ECM
+        Return inp(ActualPos).FanType = srs.ATLAS_ECM
     End Function
     Public Function IS_EXPORT() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.EXPORT
+        Return inp(ActualPos).FanType = srs.EXPORT
     End Function
     Public Function IS_EXPORT_ECM() As Boolean
-        Return inp(ActualPos).FanType = creator.FanTypeCode.EXPORT_ECM
+        Return inp(ActualPos).FanType = srs.EXPORT_ECM
     End Function
 
 

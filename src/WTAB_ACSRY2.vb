@@ -54,7 +54,7 @@ Module WTAB_ACSRY2
         If InStr(tstr, "R") Then ROCA_GRUP = "R"
         AccLin.GARREREL = GRUP
         AccLin.sytanix = CIVERSION
-        AccLin.roca = ROCA_GRUP
+        AccLin.rensanex = ROCA_GRUP
         ' Val yields 0 for an empty or non-numeric cell, and CShort fails above 32767.
         AccLin.INTERNAL_CODE = CShort(ValFromField(0))
         AccLin.SERIE = StringFromField(1)
@@ -258,6 +258,94 @@ Module WTAB_ACSRY2
     End Function
     Private Function ValFromField(ByVal FieldIndex As Short) As Double
         ValFromField = Val(XLS_tb(RowPos)(FieldIndex))
+    End Function
+
+    ''' <summary>
+    ''' Loads accessory AcsryRecNum: slot AcsryRecNum of AccLins into AccLin or, for the new
+    ''' accessories, into AccLin_NEW the ellelia.xlsx row of position AcsryRecNum - 2 (the readers
+    ''' set AcsryRecNum to the position plus 2; position k is row k - 1).
+    ''' </summary>
+    Public Sub GetFileAcsry()
+        If IS_NEW_ACC() Then
+            AccLin_NEW = NEW_ACC_Rows()(AcsryRecNum - 3)
+        Else
+            AccLin = AccLins(AcsryRecNum)
+        End If
+    End Sub
+
+    Private Function NEW_ACC_Rows() As String()()
+        NEW_ACC_XLSX_ACC_SHEET_PARMS()
+        Return NEW_ACC_CreateTable(NEW_ACC_XLS_SHEET_NAME)
+    End Function
+
+    ''' <summary>
+    ''' Number of accessory positions the offer walks: the sheet rows of the new accessories, the
+    ''' listed items for GARRINIX (read through AcsoryRecno), otherwise every record.
+    ''' </summary>
+    Public Function GET_Num_Acc() As Int16
+        If IS_NEW_ACC() Then
+            NEW_ACC_Rows()
+            Return NEW_ACC_END_ROW - NEW_ACC_START_ROW + 1
+        ElseIf IsUser("GARRINIX") Then
+            Return AccGridNumOfItems
+        End If
+        Return AcsryNumOfRec
+    End Function
+
+    ''' <summary>
+    ''' Loads accessory position CodAcc, mapped as the offer readers map it, and returns its list
+    ''' price: for GARREREL the price list by part code (the one the fill rules require), otherwise
+    ''' the sheet's price column or the user's price column (UserIdx).
+    ''' </summary>
+    Public Function AcsrPrice(ByVal CodAcc As Int16) As Double
+        Dim s As String = ""
+        If IS_NEW_ACC() Then
+            AcsryRecNum = CodAcc + 2
+        ElseIf IsUser("GARRINIX") Then
+            AcsryRecNum = AcsoryRecno(CodAcc)
+        Else
+            AcsryRecNum = CodAcc
+        End If
+        GetFileAcsry()
+        If IsUser("GARREREL") Then
+            WTAB_DATITEC2.SorteList_PRICES.TryGetValue(Trim(Get_AccLin("PARTE")), s)
+        ElseIf IS_NEW_ACC() Then
+            s = AccLin_NEW(_Col_Price)
+        Else
+            s = {AccLin.Prezzo, AccLin.prezzo2, AccLin.prezzo3, AccLin.PriceJalrarel, "", "", AccLin.PriceCMLSpanish}(UserIdx())
+        End If
+        Return DecP(s)
+    End Function
+
+    ''' <summary>
+    ''' Field FieldName of the loaded accessory: of AccLin, or through Get_AccLin_NEW for the new
+    ''' accessories.
+    ''' </summary>
+    Public Function Get_AccLin(ByVal FieldName As String) As String
+        If IS_NEW_ACC() Then Return Get_AccLin_NEW(FieldName)
+        Return GetType(AccessorLine).GetField(FieldName).GetValue(AccLin)
+    End Function
+
+    ''' <summary>
+    ''' SIGLA (code shown), PARTE (part code) or DESCR (user's language) of the loaded ellelia.xlsx
+    ''' row AccLin_NEW.
+    ''' </summary>
+    Public Function Get_AccLin_NEW(ByVal FieldName As String) As String
+        Select Case FieldName
+            Case "SIGLA" : Return AccLin_NEW(_Col_ALFA_SIGLA_ELLELIA)
+            Case "PARTE" : Return AccLin_NEW(_Col_MAG_CODE_ELLELIA)
+            Case "DESCR" : Return AccLin_NEW(_Col_DESCR)
+        End Select
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Name of the loaded accessory: 0 its description, otherwise code and description.
+    ''' </summary>
+    Public Function accNam(ByVal NameKind As Short) As String
+        Dim s As String = Trim(Get_AccLin("DESCR"))
+        If NameKind = 0 Then Return s
+        Return Trim(Trim(Get_AccLin("SIGLA")) & " " & s)
     End Function
 
 End Module

@@ -17,7 +17,6 @@ Imports System.DirectoryServices
 Imports System.Net.Mail
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 Imports DocumentFormat.OpenXml.Math
-Imports DocumentFormat.OpenXml.Spreadsheet
 Imports DocumentFormat.OpenXml.Drawing
 
 Partial Module vbvar

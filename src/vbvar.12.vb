@@ -12,15 +12,14 @@ Partial Module vbvar
     Private ActualModelName_1speed_GARREREL As String
 
     Private XlsRow As Short
-    Private XlsDescrCol, XlsSiglaCol, XlsPartCol, XlsPriceCol, XlsQuantCol, _
-            XlsQxPrCol, XlsScontoCol, XlsNettoCol As Integer
+    Private XlsDescrCol As Integer
 
 
     '**************************************************
     '* XLs report - Part summary ready for production
     '**************************************************
-    Private Tot_fancoil_Quant() As Integer
-    Private Tot_fancoil_price() As Single
+    Private Tot_fancoil_Quant(25) As Integer
+    Private Tot_fancoil_price(25) As Single
 
     '**************************************************
     '* Print Model in Excel 

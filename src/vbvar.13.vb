@@ -515,6 +515,7 @@ Partial Module vbvar
         If LOGO_FILE_PATH = "" Then Exit Sub
 
         ' The path is relative, so it is resolved against the current directory.
+        If LOGO_FILE_PATH.Contains("PELNEDOR.") Then LOGO_FILE_PATH = RESOURCE_TO_FILE(LOGO_FILE_PATH)
         If Dir(LOGO_FILE_PATH) = "" Then
             MsgBox("MISSING file for LOGO")
             Exit Sub

@@ -40,7 +40,7 @@ Partial Module vbvar
     Dim PDF2_PAGE_NUMBER As Integer
     Dim PDF2_2COLUMNS_TEXT As Boolean
 
-    Dim FunzNam() As String
+    Dim FunzNam(2) As String
     Dim DRAWING_at_Position() As Boolean
 
     Dim PDF2_DrawStyle As PdfFileWriter.DrawStyle

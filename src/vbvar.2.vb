@@ -42,18 +42,18 @@ Partial Module vbvar
             ' Background False makes Word finish spooling before Close runs.
             ThisDocument.PrintOut(Background:=False, Append:=False, Range:=i, Item:=N, Copies:=1, PageType:=M, PrintToFile:=False, ManualDuplexPrint:=False)
             Dim t As Double
-            t = Timer
+            t = DateAndTime.Timer
             ' Pumps messages for about one second so Word can finish before the document is
             ' closed.
-            Do While Timer < t + 1
+            Do While DateAndTime.Timer < t + 1
                 System.Windows.Forms.Application.DoEvents()
             Loop
 
             N = 0
             ' 0 closes without saving changes.
             ThisDocument.Close(N)
-            t = Timer
-            Do While Timer < t + 1
+            t = DateAndTime.Timer
+            Do While DateAndTime.Timer < t + 1
                 System.Windows.Forms.Application.DoEvents()
             Loop
 

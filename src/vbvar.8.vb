@@ -174,6 +174,10 @@ Partial Module vbvar
         AT.Invoke()
         If Fun = eFn.FN2 And IsAirRh Then
             ValToPrint = inp(ActualPos).UR1
+            tbl.Rows.Add()
+            EndOfSpeedCell += 1
+            tbl.Cell(EndOfSpeedCell, 1).Range.Text = F
+            tbl.Cell(EndOfSpeedCell, 2).Range.Text = Format(ValToPrint, u)
         End If
 
         u = FramLin()

@@ -1,0 +1,62 @@
+''' <summary>
+''' The start (issue 3): the first screen with the workbook's texts, its buttons' keys for
+''' MainProg, the language picker and the settings that keep the choice for the next start.
+''' </summary>
+Public Class StartTests
+    Public Sub New()
+        ProgramData.Load()
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsWorkbookTextsAndSetsMainProgsKeys()
+        Parm.PressedKey = 99
+        Using F As New START
+            F.Show()
+            Assert.Equal("New selection", F.CmdNew.Text)
+            F.CmdNew.PerformClick()
+            Assert.False(F.Visible)
+            Assert.Equal(99, CInt(Parm.PressedKey))
+        End Using
+        Using F As New START
+            F.Show()
+            F.Cmd_EXIT.PerformClick()
+            Assert.Equal(-1110, CInt(Parm.PressedKey))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LanguagePickerSwitchesTextsAndStoresTheChoice()
+        Try
+            Using F As New START
+                F.Show()
+                ProgramData.WhenShown(Of What_Lang)(Sub(Picker)
+                                                        Assert.Equal(NumOfLangNames, Picker.Lst.Items.Count)
+                                                        Picker.Lst.SelectedItem = "Italian"
+                                                        Picker.Cmd11.PerformClick()
+                                                    End Sub)
+                F.CmdLang.PerformClick()
+                Assert.Equal("Nuova selezione", F.CmdNew.Text)
+                Assert.Equal(2, CInt(NotDLL.My_Settings.TextField))
+            End Using
+        Finally
+            ProgramData.UseLanguage("EN")
+            CreateLangFile()
+            OpenFrames()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSavedInOneRunAreReadInTheNext()
+        Dim Kept = NotDLL.My_Settings.PercorsoArchiviazioneProgetti
+        NotDLL.My_Settings.TextField = 2
+        NotDLL.My_Settings.PercorsoArchiviazioneProgetti = "/tmp/garrerel-projects"
+        NotDLL.My_Settings.Save()
+        NotDLL.My_Settings.Load_Defaults()
+        NotDLL.My_Settings.Load()
+        Assert.Equal(2, CInt(NotDLL.My_Settings.TextField))
+        Assert.Equal("/tmp/garrerel-projects", NotDLL.My_Settings.PercorsoArchiviazioneProgetti)
+        NotDLL.My_Settings.TextField = 1
+        NotDLL.My_Settings.PercorsoArchiviazioneProgetti = Kept
+        NotDLL.My_Settings.Save()
+    End Sub
+End Class
