@@ -6,7 +6,8 @@ Option Compare Text
 ''' SENSIBLE POWER (W), RELATIVE HUMIDITY OR WET BULB, WATER OUTLET TEMPERATURE, FLOW OR PRESSURE
 ''' DROP. THE BOXES SHOW INP(ACTUALPOS) (SET_DEFAULT_INPUT AT START) EACH TIME THE FORM IS SHOWN;
 ''' NEXT STORES THEM WITH THE VALUES SETRAFFVAR/SETRISCVAR HAND ON (KCAL/H, L/H, M OF WATER) AND
-''' SETS REVISIOCALC WHEN NOTHING CHANGED, SO THAT MAINPROG KEEPS THE ROW CHOSEN BEFORE.
+''' SETS REVISIOCALC WHEN THE USER CAME BACK FROM THE RESULTS AND CHANGED NOTHING, SO THAT
+''' MAINPROG KEEPS THE ROW CHOSEN BEFORE.
 ''' </summary>
 Public Class AskOperData2
 
@@ -79,7 +80,7 @@ Public Class AskOperData2
             If Qw_lh Then D(f).IQWI = D(f).IQW / F3600 Else D(f).IQW = D(f).IQWI * F3600
         Next
         inp(ActualPos).Risc = D(Funct.Risc) : inp(ActualPos).Raff = D(Funct.Raff)
-        RevisioCalc = (Before = Values())
+        RevisioCalc = Parm.PrecPag <> 0 AndAlso Before = Values()
         SetReqNextStep(1, Me)
     End Sub
 

@@ -331,10 +331,7 @@ Partial Class CalcGrid
     Private Sub SHOW_FILE(ByVal FileName As String)
         Dim Proj As String = ProjArchiv
         ProjArchiv = FileName
-        Try
-            OPEN_APPLICATION_TO_SHOW_FILE(IO.Path.GetExtension(FileName))
-        Catch ex As Exception
-        End Try
+        OPEN_APPLICATION_TO_SHOW_FILE(IO.Path.GetExtension(FileName))
         ProjArchiv = Proj
     End Sub
 

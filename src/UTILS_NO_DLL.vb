@@ -100,7 +100,11 @@ Module UTILS_NO_DLL
 
 
     System.Windows.Forms.Application.DoEvents()
-    P.Start()
+    ' WITH NO VIEWER FOR THE TYPE (UNDER MONO: NO XDG-OPEN) THE FILE STAYS AS WRITTEN.
+    Try
+      P.Start()
+    Catch ex As Exception
+    End Try
     System.Windows.Forms.Application.DoEvents()
 
   End Sub

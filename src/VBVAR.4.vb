@@ -122,7 +122,7 @@ Partial Module vbvar
 
             tbl.Rows.Add()
             Row = Row + 1
-            tbl.Cell(Row, 1).Range.Text = F
+            tbl.Cell(Row, 1).Range.Text = u
             For SpeedIdx = FIRST_POS_OF_SPEEDS_SAVED To LAST_POS_OF_SPEEDS_SAVED
                 ' Maps the first saved speed to column 2, the next to column 3, and so on.
                 tbl.Cell(Row, SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED + 2).Range.Text = H_SPEED_NAME(SpeedIdx)

@@ -170,13 +170,9 @@ Partial Module vbvar
     End Sub
 
     Private Sub XLSX_SHOW_FILE()
-        Dim filePath As String = ProjArchiv
-
-        Dim p As New Process()
         ' Opens the file with the program associated with its extension, so it must run after the
         ' file is saved and protected.
-        p.StartInfo = New ProcessStartInfo(filePath)
-        p.Start()
+        OPEN_APPLICATION_TO_SHOW_FILE("xlsx")
 
     End Sub
 

@@ -202,11 +202,7 @@ Public Class OfferTests
     <Fact>
     Public Sub XlsxPriceSheet_HoldsModelsAccessoriesAndTotals()
         Dim Preview = Offer()
-        ' THE SHEET IS SAVED, THEN OPENED IN THE PROGRAM OF ITS TYPE, WHICH A TEST MACHINE MAY NOT HAVE.
-        Try
-            Preview.CmdXLSX.PerformClick()
-        Catch ex As ComponentModel.Win32Exception
-        End Try
+        Preview.CmdXLSX.PerformClick()
         Preview.Close()
         StringAssert(ProjArchiv, ".XLSX")
         Using d = SpreadsheetDocument.Open(ProjArchiv, False)
