@@ -1,7 +1,7 @@
 ''' <summary>
 ''' PHASE 77: AFTER A UNIT IS DONE, ANOTHER POSITION OR ON TO THE OFFER. A NEW POSITION STARTS AS A COPY OF
 ''' THE LAST ONE AND GOES BACK TO THE UNIT INPUT (PRESSEDKEY -11), WHICH THEN SETS ITS ACCESSORY PIECES
-''' (ISNEWPOSREQUESTED). THE OFFER LEAVES PRESSEDKEY AT 99 (NEXT PHASE); BACK GIVES 10.
+''' (ISNEWPOSREQUESTED). THE OFFER GIVES 4 (FORWARD, ALSO AFTER A BACK); BACK GIVES 10.
 ''' </summary>
 Partial Class AskMoreGrid
     Inherits System.Windows.Forms.Form
@@ -31,7 +31,7 @@ Partial Class AskMoreGrid
     End Sub
 
     Private Sub CmdOffer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdOffer.Click
-        Close()
+        SetReqNextStep(1, Me)
     End Sub
 
     Private Sub CmdBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdBack.Click

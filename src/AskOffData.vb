@@ -1,6 +1,6 @@
 ''' <summary>
 ''' PHASE 85: THE OFFER DATA THAT THE OFFER PRINTS (CUSTOMER, AGENT, JOB, OFFER NUMBER, DATE, DISCOUNT) AND
-''' WHAT IT PRINTS. NEXT KEEPS THEM AND LEAVES PRESSEDKEY AT 99 (NEXT PHASE); BACK GIVES 10.
+''' WHAT IT PRINTS. NEXT KEEPS THEM AND GIVES 4 (FORWARD, ALSO AFTER A BACK); BACK GIVES 10.
 ''' </summary>
 Partial Class AskOffData
     Inherits System.Windows.Forms.Form
@@ -46,7 +46,7 @@ Partial Class AskOffData
             .StampoDISE = Chk(6).Checked
         End With
         Sconto = 1 - Val(InOff.ScontoInp) / 100
-        Close()
+        SetReqNextStep(1, Me)
     End Sub
 
     Private Sub CmdBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdBack.Click

@@ -276,6 +276,8 @@ Public Class CalcGrid_Chart
             ' the curve. The Short counter limits a series to 32767 flattened points.
             For ser_idx = 0 To CHRT.Series.Count - 1
                 Dim gp As New Drawing2D.GraphicsPath
+                ' A MODEL WITH ONE ROW IN RANGE HAS NO CURVE (ADDCURVE TAKES TWO POINTS OR MORE): ITS SERIES STAYS EMPTY.
+                If c(ser_idx).Length < 2 Then Continue For
                 gp.AddCurve(c(ser_idx))
                 Dim tf As New Drawing2D.Matrix
                 tf.Translate(0, 0)

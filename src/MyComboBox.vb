@@ -17,4 +17,10 @@ Public Class MyComboBox
             ItemHeights(Index) = value
         End Set
     End Property
+
+    ' MONO SIZES THE OPEN LIST BEFORE THE DROPDOWN EVENT; ONRESIZE SIZES IT AGAIN FOR THE ITEM HEIGHT THE HANDLERS SET.
+    Protected Overrides Sub OnDropDown(ByVal e As EventArgs)
+        MyBase.OnDropDown(e)
+        OnResize(e)
+    End Sub
 End Class

@@ -1,5 +1,5 @@
 ''' <summary>
-''' PHASE 1: THE FIRST SCREEN. A NEW SELECTION LEAVES PRESSEDKEY AT 99, SO MAINPROG GOES ON TO THE
+''' PHASE 1: THE FIRST SCREEN. A NEW SELECTION GIVES 4 (FORWARD, ALSO AFTER A BACK), SO MAINPROG GOES ON TO THE
 ''' UNIT INPUT; AN OPENED PROJECT GIVES -11 (STRAIGHT TO ASKMOBIL WITH THE PROJECT'S POSITIONS);
 ''' EXIT GIVES -1110. THE LANGUAGE PICKER RELOADS THE TEXTS IN THE CHOSEN LANGUAGE.
 ''' </summary>
@@ -32,7 +32,7 @@ Partial Class START
     End Sub
 
     Private Sub CmdNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdNew.Click
-        Close()
+        SetReqNextStep(1, Me)
     End Sub
 
     Private Sub CmdOpen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdOpen.Click

@@ -134,7 +134,7 @@ Public Class OfferTests
             f.Show()
             f.CmdOffer.PerformClick()
         End Using
-        Assert.Equal(99S, Parm.PressedKey)
+        Assert.Equal(4S, Parm.PressedKey)
         IsNewPosRequested = False
     End Sub
 
@@ -146,6 +146,7 @@ Public Class OfferTests
             f.Chk(0).Checked = True : f.Chk(1).Checked = True : f.Chk(2).Checked = True : f.Chk(5).Checked = False
             f.CmdNext.PerformClick()
         End Using
+        Assert.Equal(4S, Parm.PressedKey)
         Assert.Equal(-1S, InOff.StampoPrezNet)
         Assert.Equal(0.8F, Sconto, 3)
         Dim Preview = Offer()

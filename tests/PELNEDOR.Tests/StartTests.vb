@@ -15,7 +15,7 @@ Public Class StartTests
             Assert.Equal("New selection", F.CmdNew.Text)
             F.CmdNew.PerformClick()
             Assert.False(F.Visible)
-            Assert.Equal(99, CInt(Parm.PressedKey))
+            Assert.Equal(4, CInt(Parm.PressedKey))
         End Using
         Using F As New START
             F.Show()
