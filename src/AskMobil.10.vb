@@ -139,12 +139,6 @@ Partial Friend Class AskMobil
         End With
     End Sub
 
-    ' MTL AND THE MELREMEX CRC TAKE THE EXTERNAL PRESSURE AS A VALUE IN PA (EXTPRESSVAL); THE OTHER
-    ' SERIES CHOOSE ONE OF THEIR STANDARD PRESSURES FC().EXTPRESS() BY INDEX.
-    Private Function EXT_PRESS_BY_TEXT_BOX() As Boolean
-        Return IS_MTL() Or (IsUser("MELREMEX") And (IS_CRC() Or IS_CRC_ECM()))
-    End Function
-
     Private Sub SetExtPress()
         If idxExtPress <= 0 Then Exit Sub
         Dim i As Short, ByText As Boolean = EXT_PRESS_BY_TEXT_BOX()

@@ -35,7 +35,6 @@ Partial Class AskMoreGrid
     End Sub
 
     Private Sub CmdBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdBack.Click
-        Parm.PressedKey = 10
-        Close()
+        SetReqNextStep(2, Me)
     End Sub
 End Class

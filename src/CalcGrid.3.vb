@@ -309,7 +309,7 @@ Partial Class CalcGrid
     ''' PROG_USER_FC_n OF THE TEMP FOLDER, AS THE OFFER'S XLSX (VBVAR.14).
     ''' </summary>
     Private Function GRID_FILE(ByVal Ext As String) As String
-        Dim Proj As String = ProjArchiv, n As Short
+        Dim Proj As String = ProjArchiv
         Dim Temp As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & PROG_USER & "_FC"
         If Ext = ".TXT" Or Ext = ".pdf" Then
             If ProjArchiv = "" Then ProjArchiv = Temp
@@ -321,10 +321,8 @@ Partial Class CalcGrid
             ProjArchiv = Proj
             Exit Function
         End If
-        For n = 0 To 9
-            GRID_FILE = Temp & "_" & n & Ext
-            If Not FileInUse(GRID_FILE) Then Exit For
-        Next
+        GRID_FILE = OUT_FILE(Ext)
+        ProjArchiv = Proj
     End Function
 
     ' OPENS THE FILE IN ITS VIEWER (UNDER MONO THROUGH XDG-OPEN); WITHOUT ONE THE FILE STAYS AS WRITTEN.

@@ -55,8 +55,7 @@ Partial Class OfferShow
     End Sub
 
     Private Sub CmdBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CmdBack.Click
-        Parm.PressedKey = 10
-        Close()
+        SetReqNextStep(2, Me)
     End Sub
 
     Private Sub Cmd_EXIT_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Cmd_EXIT.Click

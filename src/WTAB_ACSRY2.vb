@@ -293,12 +293,9 @@ Module WTAB_ACSRY2
     End Function
 
     ''' <summary>
-    ''' Loads accessory position CodAcc, mapped as the offer readers map it, and returns its list
-    ''' price: for GARREREL the price list by part code (the one the fill rules require), otherwise
-    ''' the sheet's price column or the user's price column (UserIdx).
+    ''' Loads accessory position CodAcc, mapped as the offer readers map it.
     ''' </summary>
-    Public Function AcsrPrice(ByVal CodAcc As Int16) As Double
-        Dim s As String = ""
+    Public Sub GetFileAcsryOf(ByVal CodAcc As Int16)
         If IS_NEW_ACC() Then
             AcsryRecNum = CodAcc + 2
         ElseIf IsUser("GARRINIX") Then
@@ -307,6 +304,16 @@ Module WTAB_ACSRY2
             AcsryRecNum = CodAcc
         End If
         GetFileAcsry()
+    End Sub
+
+    ''' <summary>
+    ''' Loads accessory position CodAcc (GetFileAcsryOf) and returns its list price: for GARREREL
+    ''' the price list by part code (the one the fill rules require), otherwise the sheet's price
+    ''' column or the user's price column (UserIdx).
+    ''' </summary>
+    Public Function AcsrPrice(ByVal CodAcc As Int16) As Double
+        Dim s As String = ""
+        GetFileAcsryOf(CodAcc)
         If IsUser("GARREREL") Then
             WTAB_DATITEC2.SorteList_PRICES.TryGetValue(Trim(Get_AccLin("PARTE")), s)
         ElseIf IS_NEW_ACC() Then

@@ -199,7 +199,7 @@ Partial Module vbvar
     ''' PRESSURE OF INDEX EXTPRESSIDX.
     ''' </summary>
     Private Function EXT_PRESS_VAL() As Single
-        If IS_MTL() Or (IsUser("MELREMEX") And (IS_CRC() Or IS_CRC_ECM())) Then Return ExtPressIdx
+        If EXT_PRESS_BY_TEXT_BOX() Then Return ExtPressIdx
         Return FC(FanType).ExtPress(ExtPressIdx)
     End Function
 
@@ -349,7 +349,7 @@ Partial Module vbvar
     ''' THE FIRST FILE PROG_USER_FC_0..9 WITH EXTENSION EXT IN THE TEMPORARY FOLDER THAT NO PROGRAM HOLDS OPEN
     ''' (THE NAMES OF THE XLSX EXPORT); IT BECOMES PROJARCHIV, THE FILE SHOWN AT THE END.
     ''' </summary>
-    Private Function OUT_FILE(ByVal Ext As String) As String
+    Public Function OUT_FILE(ByVal Ext As String) As String
         For i As Short = 0 To 9
             ProjArchiv = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & PROG_USER & "_FC_" & i & Ext
             If Not FileInUse(ProjArchiv) Then Exit For

@@ -164,21 +164,14 @@ Partial Module vbvar
     ''' THE SELECTED ACCESSORIES, NUMBERED, UNDER THE TITLE OF FRAME 38 (SELECTION AS WORD_PRINTACCESSOR).
     ''' </summary>
     Private Sub TXT_PrintAccessor()
-        Dim n As Integer, IsSelac As Boolean
+        Dim n As Integer
         FrameParm(38)
         TXT_TITLE(FramLin())
         TXT_TAB_START(1, 6, False)
         For CodAcc = 1 To GET_Num_Acc()
-            IsSelac = IsAccSelected(CodAcc)
-            If IS_NEW_ACC() Then
-                AcsryRecNum = CodAcc + 2
-            ElseIf IsUser("GARRINIX") Then
-                AcsryRecNum = AcsoryRecno(CodAcc) : IsSelac = True
-            Else
-                AcsryRecNum = CodAcc
-            End If
-            If IsSelac Then
-                GetFileAcsry()
+            ' GARRINIX LISTS EVERY ACCESSORY, SELECTED OR NOT.
+            If IsAccSelected(CodAcc) Or (IsUser("GARRINIX") And Not IS_NEW_ACC()) Then
+                GetFileAcsryOf(CodAcc)
                 If accNam(2) <> "" Then
                     n += 1
                     F = n & vbTab & accNam(2) & "\" : SendPrn()

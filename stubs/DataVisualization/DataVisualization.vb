@@ -24,14 +24,12 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Emf
     End Enum
     Public Enum AntiAliasingStyles
-        None
         All
     End Enum
     Public Enum TextAntiAliasingQuality
         High
     End Enum
     Public Enum DateTimeIntervalType
-        Auto
         Number
     End Enum
     Public Enum LabelMarkStyle
@@ -205,11 +203,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public IsVisibleInLegend As Boolean = True
         Public Color As Color = Color.Blue
         Public ReadOnly Points As New DataPointCollection
-        Public Sub New()
-        End Sub
-        Public Sub New(name As String)
-            Me.Name = name
-        End Sub
     End Class
 
     Public Class Legend

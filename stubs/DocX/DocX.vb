@@ -12,7 +12,6 @@ Namespace Novacode
         left
         center
         right
-        both
     End Enum
 
     ' COLUMNWIDTH: SETWIDTHS GIVES POINTS. WINDOW: THE TABLE FILLS THE PAGE WIDTH AND SETWIDTHS GIVES PROPORTIONS
@@ -34,7 +33,6 @@ Namespace Novacode
     End Class
 
     Public Class DocX
-        Implements IDisposable
         Friend Body As New W.Body
         Friend Images As New List(Of Byte())
         Private FileName As String
@@ -70,9 +68,6 @@ Namespace Novacode
                 main.Document = New W.Document(b)
             End Using
         End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     ' BOLD, FONTSIZE, FONT AND COLOR ACT ON THE TEXT OF THE LAST APPEND
@@ -93,7 +88,7 @@ Namespace Novacode
             Set(value As Alignment)
                 Al = value
                 If P.ParagraphProperties Is Nothing Then P.ParagraphProperties = New W.ParagraphProperties
-                P.ParagraphProperties.Justification = New W.Justification With {.Val = {W.JustificationValues.Left, W.JustificationValues.Center, W.JustificationValues.Right, W.JustificationValues.Both}(value)}
+                P.ParagraphProperties.Justification = New W.Justification With {.Val = {W.JustificationValues.Left, W.JustificationValues.Center, W.JustificationValues.Right}(value)}
             End Set
         End Property
 

@@ -23,7 +23,6 @@ Namespace PdfFileWriter
     Public Enum TextBoxJustify
         Left
         Center
-        Right
     End Enum
     Public Enum DrawStyle
         Normal
@@ -31,11 +30,6 @@ Namespace PdfFileWriter
     End Enum
     Public Enum PaintOp
         Stroke
-    End Enum
-    Public Enum PdfLineCap
-        Butt
-        Round
-        Square
     End Enum
     Public Enum DestFit
         Fit
@@ -298,10 +292,6 @@ Namespace PdfFileWriter
 
         Public Sub SetLineWidth(Width As Double)
             Pen.Width = Width
-        End Sub
-
-        Public Sub SetLineCap(LineCap As PdfLineCap)
-            Pen.LineCap = CType(LineCap, XLineCap)
         End Sub
 
         Public Sub SetColorStroking(StrokingColor As Color)

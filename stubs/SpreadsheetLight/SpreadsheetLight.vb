@@ -66,9 +66,6 @@ Namespace SpreadsheetLight
         Public Sub SetCellValue(RowIndex As Integer, ColumnIndex As Integer, Data As Single)
             SetNumber(RowIndex, ColumnIndex, Data.ToString("R", CultureInfo.InvariantCulture))
         End Sub
-        Public Sub SetCellValue(RowIndex As Integer, ColumnIndex As Integer, Data As Double)
-            SetNumber(RowIndex, ColumnIndex, Data.ToString("R", CultureInfo.InvariantCulture))
-        End Sub
         Private Sub SetNumber(r As Integer, col As Integer, v As String)
             Dim c As Cell = GetCell(r, col)
             c.RemoveAllChildren() : c.DataType = Nothing

@@ -8,10 +8,8 @@ Imports System.Reflection
 Public Class AccessoryTests
     Public Sub New()
         ProgramData.Load()
-        ActualPos = 1 : InOff.NumOfPositions = 1 : AccesoriesSelection = False
+        AccesoriesSelection = False
         inp(1).NumOfCoils = 1 : inp(1).NumUnit = 1
-        Initialize_AccSelected()
-        Parm.PressedKey = 99 : FANCOIL_SELECTION_ERROR_CODE = 0
     End Sub
 
     ' THE UNIT AS THE RESULTS GRID LEAVES IT SELECTED: SERIES AND SIZE INDEX.

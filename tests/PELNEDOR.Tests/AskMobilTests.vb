@@ -10,7 +10,7 @@ Public Class AskMobilTests
     Public Sub New()
         ProgramData.Load()
         If NewSelection.FanType = 0 Then NewSelection = inp(1)
-        ActualPos = 1 : InOff.NumOfPositions = 1 : inp(1) = NewSelection
+        inp(1) = NewSelection
     End Sub
 
     Private Shared Function Shown() As AskMobil

@@ -9,12 +9,11 @@ Public Class CalcTests
     Public Sub New()
         ProgramData.Load()
         If Start.FanType = 0 Then Start = inp(1)
-        ActualPos = 1 : inp(1) = Start
+        inp(1) = Start
         inp(1).FanType = 1 : inp(1).NumOfCoils = 1 : inp(1).ResaMax = 0 : inp(1).Scelto = -1 : inp(1).IsSensPower = 0
         inp(1).Raff.PRI = 2500 : inp(1).Raff.PR = 2500 * F860 : inp(1).Raff.TS = 27 : inp(1).TH = 19
         inp(1).Raff.TE = 7 : inp(1).Raff.ITU = 12
         IsAirTh = -1 : IsWaterTemp = -1 : IsWaterFlow = 0 : IsWaterDrop = 0
-        Parm.PressedKey = 99 : FANCOIL_SELECTION_ERROR_MESSAGE = "" : FANCOIL_SELECTION_ERROR_CODE = 0
     End Sub
 
     ' THE SPEED RANGE AS ASKMOBIL AND MAINPROG SET IT; THEN EXECALC, ANSWERING ITS MESSAGE BOXES.

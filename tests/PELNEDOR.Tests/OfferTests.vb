@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports DocumentFormat.OpenXml.Packaging
-Imports PdfSharp.Pdf.Content.Objects
 
 ''' <summary>
 ''' THE OFFER (ISSUE 10): ANOTHER POSITION, THE OFFER DATA, THE PREVIEW AND EVERY OUTPUT OF OFFERSHOW,
@@ -93,18 +92,9 @@ Public Class OfferTests
 
     ' THE TEXT OF THE PDF'S PAGES (THE STRINGS ITS PAGES DRAW, IN ORDER).
     Private Shared Function PdfText(ByVal Path As String) As String
-        Dim s As New Text.StringBuilder
-        Dim Collect As Action(Of CObject) = Sub(o)
-                                                If TypeOf o Is CString Then s.Append(CType(o, CString).Value)
-                                                If TypeOf o Is COperator Then Collect(CType(o, COperator).Operands)
-                                                If TypeOf o Is CSequence Then CType(o, CSequence).ToList.ForEach(Collect)
-                                            End Sub
-        Using d = PdfSharp.Pdf.IO.PdfReader.Open(Path, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
-            For Each Page As PdfSharp.Pdf.PdfPage In d.Pages
-                Collect(PdfSharp.Pdf.Content.ContentReader.ReadContent(Page))
-            Next
+        Using d = UglyToad.PdfPig.PdfDocument.Open(Path)
+            Return String.Concat(d.GetPages.Select(Function(p) p.Text))
         End Using
-        Return s.ToString
     End Function
 
     ' THE CUSTOMER, BOTH MODELS AND THEIR ACCESSORIES ARE IN TEXT.

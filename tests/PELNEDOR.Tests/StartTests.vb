@@ -9,7 +9,6 @@ Public Class StartTests
 
     <Fact>
     Public Sub StartShowsWorkbookTextsAndSetsMainProgsKeys()
-        Parm.PressedKey = 99
         Using F As New START
             F.Show()
             Assert.Equal("New selection", F.CmdNew.Text)
