@@ -43,7 +43,7 @@ Module WTAB_PERS2
         'Titolo
         RowPos = 1
         ls = ""
-        Do While RowPos <= XLS_tb.GetUpperBound(0)
+        Do
             ls = Left(StringFromField(0), 2)
             If ls = "/*" Then Exit Do
             RowPos += 1
