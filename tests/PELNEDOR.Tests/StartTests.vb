@@ -28,14 +28,19 @@ Public Class StartTests
         Try
             Using F As New START
                 F.Show()
-                ProgramData.WhenShown(Of What_Lang)(Sub(Picker)
-                                                        Assert.Equal(NumOfLangNames, Picker.Lst.Items.Count)
-                                                        Picker.Lst.SelectedItem = "Italian"
-                                                        Picker.Cmd11.PerformClick()
-                                                    End Sub)
-                F.CmdLang.PerformClick()
-                Assert.Equal("Nuova selezione", F.CmdNew.Text)
-                Assert.Equal(2, CInt(NotDLL.My_Settings.TextField))
+                ' EVERY LANGUAGE OF THE PICKER GIVES CAPTIONS (THOSE WITHOUT A TRANSLATION READ ENGLISH).
+                For i = 1 To NumOfLangNames
+                    Dim Name = LangNamesShown(i)
+                    ProgramData.WhenShown(Of What_Lang)(Sub(Picker)
+                                                            Assert.Equal(NumOfLangNames, Picker.Lst.Items.Count)
+                                                            Picker.Lst.SelectedItem = Name
+                                                            Picker.Cmd11.PerformClick()
+                                                        End Sub)
+                    F.CmdLang.PerformClick()
+                    Assert.Equal(CInt(Texts_Field(i)), CInt(NotDLL.My_Settings.TextField))
+                    Assert.All({F.LblTitle, F.CmdNew, F.CmdOpen, F.CmdLang, F.Cmd_EXIT}, Sub(c) Assert.NotEqual("", c.Text))
+                    If Name = "Italian" Then Assert.Equal("Nuova selezione", F.CmdNew.Text)
+                Next
             End Using
         Finally
             ProgramData.UseLanguage("EN")

@@ -2,8 +2,8 @@
 ''' THE EMBEDDED WORKBOOK SAB.xlsx, SHEET BY SHEET IN THE ORDER OF READ_WORKBOOK'S LIST
 ''' (Wtabelle2.vb:247). ROW INDEXES BELOW ARE THE LOADERS' TABLE INDEXES: ROW K OF A TABLE THAT
 ''' A LOADER (WTAB_*2.vb, Wtabelle2.vb) READS IS SHEET ROW BASEROW + K. BRAND GARREREL: GENERALE
-''' COLUMN 3, TEXTS COLUMNS 1 (ENGLISH) AND 2 (ITALIAN). REAL DATA FOR CRC (FAN TYPE 1) AND CRSL ECM
-''' (FAN TYPE 24) ONLY.
+''' COLUMN 3, TEXTS COLUMNS 1 (ENGLISH) AND 2 (ITALIAN), 3 TO 10 THE ENGLISH AGAIN. REAL DATA FOR
+''' CRC (FAN TYPE 1) AND CRSL ECM (FAN TYPE 24) ONLY.
 ''' </summary>
 Module Sab
     ' SERIES NAMES BY FAN TYPE 1..25
@@ -355,6 +355,9 @@ Module Sab
             If frames.ContainsKey(f) Then
                 For Each p In frames(f)
                     t.Put(r, 0, f, p(0), p(1))
+                    For c = 3 To 10     ' GERMAN .. RUSSIAN: NOT TRANSLATED, SO THEY READ THE ENGLISH
+                        t.Put(r, c, p(0))
+                    Next
                     r += 1
                 Next
             End If
