@@ -25,6 +25,10 @@ Public Class FCS_GARREREL
         ATLAS_PROGRAM_VERSION = False
         ShownProgramVersion = "2.90"
         PROGRAM_VERSION_TO_PRINTER = "GARREREL FCS " & ShownProgramVersion
+        ' THE EUROVENT FOOTER OF THE EXPORTS AND THE OFFER ("http://" IS ADDED WHERE THE LINK IS PRINTED).
+        ProgramVersionEUROVENT = PROGRAM_VERSION_TO_PRINTER
+        Certif_Message_EUROVENT = "Check ongoing validity of certificate:"
+        Certif_Link_EUROVENT = "www.eurovent-certification.com"
         App_Icon = My.Resources.LOGO2015
 
         MainProg.Main()

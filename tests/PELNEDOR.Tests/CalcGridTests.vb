@@ -175,6 +175,9 @@ Public Class CalcGridTests
             Assert.Contains(Flat(String.Concat(r)), Lines)
             Assert.Contains(Flat(String.Concat(r)), Pdf)
         Next
+        ' THE EUROVENT FOOTER: THE SOFTWARE VERSION, THEN THE MESSAGE AND THE LINK.
+        Assert.Equal({Flat("(E) = Eurovent certified - Software GARREREL FCS 2.90"), Flat("Check ongoing validity of certificate:"),
+                      "http://www.eurovent-certification.com"}, Lines.Skip(Lines.Count - 3))
     End Sub
 
     <Fact>

@@ -23,6 +23,11 @@ Public Module ProgramData
 
     Private Sub LoadOnce()
         PROG_USER = "GARREREL"
+        ' THE EUROVENT FOOTER AS FCS_GARREREL_LOAD AND MAINPROG.MAIN SET IT (BOTH RUN THE WHOLE PROGRAM).
+        EUROVENT_CERTIFIED = "(E) = Eurovent certified"
+        ProgramVersionEUROVENT = "GARREREL FCS 2.90"
+        Certif_Message_EUROVENT = "Check ongoing validity of certificate:"
+        Certif_Link_EUROVENT = "www.eurovent-certification.com"
         NotDLL.My_Settings.Load_Defaults()
         ArchivRecordLength = 8000
         TOLERANCE_INDEX = NotDLL.My_Settings.TOLERANCE_INDEX
