@@ -27,7 +27,7 @@ Partial Class AskOperData2
         '
         Me.GrpRaff.Location = New System.Drawing.Point(8, 8)
         Me.GrpRaff.Name = "GrpRaff"
-        Me.GrpRaff.Size = New System.Drawing.Size(380, 190)
+        Me.GrpRaff.Size = New System.Drawing.Size(380, 222)
         Me.GrpRaff.TabIndex = 0
         Me.GrpRaff.TabStop = False
         '
@@ -35,20 +35,20 @@ Partial Class AskOperData2
         '
         Me.GrpRisc.Location = New System.Drawing.Point(396, 8)
         Me.GrpRisc.Name = "GrpRisc"
-        Me.GrpRisc.Size = New System.Drawing.Size(380, 190)
+        Me.GrpRisc.Size = New System.Drawing.Size(380, 222)
         Me.GrpRisc.TabIndex = 1
         Me.GrpRisc.TabStop = False
         '
         'CmdBack
         '
-        Me.CmdBack.Location = New System.Drawing.Point(8, 208)
+        Me.CmdBack.Location = New System.Drawing.Point(8, 240)
         Me.CmdBack.Name = "CmdBack"
         Me.CmdBack.Size = New System.Drawing.Size(150, 32)
         Me.CmdBack.TabIndex = 2
         '
         'CmdNext
         '
-        Me.CmdNext.Location = New System.Drawing.Point(626, 208)
+        Me.CmdNext.Location = New System.Drawing.Point(626, 240)
         Me.CmdNext.Name = "CmdNext"
         Me.CmdNext.Size = New System.Drawing.Size(150, 32)
         Me.CmdNext.TabIndex = 3
@@ -56,7 +56,7 @@ Partial Class AskOperData2
         'AskOperData2
         '
         Me.AcceptButton = Me.CmdNext
-        Me.ClientSize = New System.Drawing.Size(784, 248)
+        Me.ClientSize = New System.Drawing.Size(784, 280)
         Me.Controls.Add(Me.GrpRaff)
         Me.Controls.Add(Me.GrpRisc)
         Me.Controls.Add(Me.CmdBack)

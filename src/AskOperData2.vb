@@ -16,12 +16,12 @@ Public Class AskOperData2
 
     Private Sub AskOperData2_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.VisibleChanged
         If Not Visible Then Exit Sub
-        Dim t(15) As String, i As Short
+        Dim t(16) As String, i As Short
         SetFormIcon(Me)
         ' FRAME 99: LINE 1 IS THE SPEED RANGE OF DEF_PARAMS_OF_SPEED_INPUT, THEN TITLE, COOLING,
-        ' HEATING, THE VALUE CAPTIONS IN THE ORDER OF T() BELOW, BACK, NEXT.
+        ' HEATING, THE VALUE CAPTIONS IN THE ORDER OF T() BELOW, BACK, NEXT, THE AIR FLOW.
         FrameParm(99)
-        For i = 0 To 15
+        For i = 0 To 16
             t(i) = FramLin()
         Next
         Text = t(1) : GrpRaff.Text = t(2) : GrpRisc.Text = t(3) : CmdBack.Text = t(14) : CmdNext.Text = t(15)
@@ -29,6 +29,10 @@ Public Class AskOperData2
         D(Funct.Risc) = inp(ActualPos).Risc : D(Funct.Raff) = inp(ActualPos).Raff
         AddFun(GrpRaff, Funct.Raff, t)
         AddFun(GrpRisc, Funct.Risc, t)
+        ' THE M3/H SPEED RANGE RATES THE UNIT AT THE AIR FLOW GIVEN HERE, ONE FOR THE POSITION.
+        If Selected_Speed_Range = InpPosSpeed_m3h Then
+            AddBox(If(GrpRaff.Visible, GrpRaff, GrpRisc), t(16), inp(ActualPos).m3h, Sub(v) inp(ActualPos).m3h = v)
+        End If
         Before = Values()
     End Sub
 

@@ -83,7 +83,7 @@ Public Class CalcTests
     End Sub
 
     <Fact>
-    Public Sub CrslEcm_OneToTenVolt_RowsByVoltage()
+    Public Sub CrslEcm_OneToTenVolt_RowsByVoltage_M3h_RowsAtTheGivenAirFlow()
         inp(1).FanType = 24
         Calc(2, Function() InpPosSpeed_1_TO_10V)
         Assert.Equal("", FANCOIL_SELECTION_ERROR_MESSAGE)
@@ -91,6 +91,23 @@ Public Class CalcTests
         Assert.All(Names, Sub(n) Assert.EndsWith(" V", n))
         Assert.True(Names.Distinct.Count > 1)
         Assert.All(Rows(ymin, ymax), Sub(v) Assert.True(v.AirFlowM3h > 0))
+
+        ' M3/H: 500 M3/H GIVEN ON THE OPERATING DATA SCREEN LIES BETWEEN TWO SPEEDS' FLOWS; EVERY ROW
+        ' IS RATED AT THE SPEED OF ITS SIZE WHOSE FLOW IS THE LEAST NOT BELOW IT.
+        Selected_Speed_Range = InpPosSpeed_m3h
+        Dim f As New AskOperData2
+        f.Show() : Application.DoEvents()
+        f.GrpRaff.Controls.OfType(Of TextBox).Last.Text = "500"
+        f.CmdNext.PerformClick()
+        Calc(2, Function() InpPosSpeed_m3h)
+        Assert.Equal("", FANCOIL_SELECTION_ERROR_MESSAGE)
+        Names = Enumerable.Range(ymin, ymax - ymin + 1).Select(Function(k) Txts(CCols.Speed, k)).ToList
+        Assert.True(Names.Distinct.Count > 1)
+        For k = ymin To ymax
+            Dim md = CInt(Values_From_Calc(k).md), Flow = Function(s As Integer) m3h_CRSL_ECM(md, s, inp(1).ExtPressIdx)
+            Dim Speed = Enumerable.Range(1, UBound(m3h_CRSL_ECM, 2)).Where(Function(s) Flow(s) >= 500).OrderBy(Flow).First
+            Assert.Equal(GiveSpeedNameToCalcGrid2_ALL(24, Speed), Txts(CCols.Speed, k))
+        Next
     End Sub
 
     <Fact>
