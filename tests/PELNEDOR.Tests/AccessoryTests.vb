@@ -21,6 +21,19 @@ Public Class AccessoryTests
         Return Enumerable.Range(1, AccGridNumOfItems).Select(Function(k) AcsorySIGLA(k)).ToArray
     End Function
 
+    ' THE DESCRIPTION OF THE SECOND LISTED ITEM IN GERMAN, A LANGUAGE WITHOUT A TRANSLATION: THE
+    ' TABLE IS READ AGAIN IN IT, AS AT A START WITH <LANG=GE>, AND THE LIST FILLED AGAIN.
+    Private Shared Function InGerman(ByVal Fill As Action) As String
+        ProgramData.UseLanguage("GE")
+        Try
+            ReadAccessoryTable() : Fill()
+            GetFileAcsryOf(AcsoryRecno(2))
+            Return accNam(0)
+        Finally
+            ProgramData.UseLanguage("EN") : ReadAccessoryTable()
+        End Try
+    End Function
+
     <Fact>
     Public Sub CrcSize30_ListsTheWorkbooksCrcAccessoriesWithPrices()
         Selected(1, 3)
@@ -28,6 +41,7 @@ Public Class AccessoryTests
         Assert.Equal({"VK2", "VK3", "TW3", "RP", "ZB", "GF1"}, Listed())
         Assert.Equal(74.0, AcsrPrice(AcsoryRecno(2)))
         Assert.Equal("VK3 3-way valve kit with thermoelectric actuator, 2-pipe", accNam(2))
+        Assert.Equal("3-way valve kit with thermoelectric actuator, 2-pipe", InGerman(AddressOf AccessoriesFillData))
     End Sub
 
     <Fact>
@@ -40,6 +54,7 @@ Public Class AccessoryTests
         Assert.Equal("Outlet plenum with circular spigots", accNam(0))
         Assert.Equal("E-PMO", Get_AccLin("PARTE"))
         Assert.Equal(1, Give_Acc_Pieces(AcsoryRecno(2)))
+        Assert.Equal("Outlet plenum with circular spigots", InGerman(AddressOf OPENXML_FillData_NEW))
     End Sub
 
     <Fact>

@@ -32,6 +32,9 @@ Module Ellelia
                 acc.PutAbs(r, 6, i + 1) : acc.PutAbs(r, 7, "ALL-") : acc.PutAbs(r, 9, v(6))
             End If
             acc.PutAbs(r, 10, v(7)) : acc.PutAbs(r, 11, v(8))
+            For c = 12 To 19    ' GE .. RU: NOT TRANSLATED, SO THEY READ THE ENGLISH
+                acc.PutAbs(r, c, v(7))
+            Next
             If CBool(v(9)) Then Sab.ListGen(CStr(v(1))) = CInt(v(2))
         Next
         Dim l As New List(Of Sheet) From {acc}

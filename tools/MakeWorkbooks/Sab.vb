@@ -254,8 +254,8 @@ Module Sab
     ''' <summary>
     ''' ACCESSORYES (RANGE CELL C1; ROWS FROM INDEX 2). COLUMNS: 0 INTERNAL CODE, 1 SERIES, 2 CODE,
     ''' 4 PART CODE, 5 VERSIONS, 9/12 SIZES 2-PIPE/4-PIPE (CRC), 13/14 SIZE RANGE, 25 FLAGS, 26 PRICE,
-    ''' 33 PARTNER FLAG, 35 ORDER, 36 ENGLISH, 37 ITALIAN. THE LAST FIELD OF EACH LINE BELOW SAYS
-    ''' WHETHER LISTGEN21 PRICES THE PART. ROWS 10-16 ARE CAUGHT BY A RULE OF ACCESSORIESFILLDATA.
+    ''' 33 PARTNER FLAG, 35 ORDER, 36 ENGLISH, 37 ITALIAN, 38-42 59 60 51 THE OTHER LANGUAGES. THE LAST
+    ''' FIELD OF EACH LINE BELOW SAYS WHETHER LISTGEN21 PRICES THE PART. ROWS 10-16 ARE CAUGHT BY A RULE OF ACCESSORIESFILLDATA.
     ''' </summary>
     Function Accessories() As Sheet
         Dim a As New Sheet("ACCESSORYES")
@@ -289,6 +289,9 @@ Module Sab
             a.Put(r, 9, v(4), "", "", v(5), v(6), v(7))
             a.Put(r, 25, v(8), v(9))
             a.Put(r, 33, v(10), "", 10 * (i + 1), v(11), v(12))
+            For Each c In {38, 39, 40, 41, 42, 59, 60, 51}     ' LANGUAGES 3 .. 10: NOT TRANSLATED, SO THEY READ THE ENGLISH
+                a.Put(r, c, v(11))
+            Next
             If CBool(v(13)) Then ListGen(CStr(v(2))) = CInt(v(9))
         Next
         a.Range("C1", "CD", rows.Length + 2)
