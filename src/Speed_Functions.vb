@@ -87,14 +87,14 @@ Module Speed_Functions
     ''' <summary>
     ''' THE TABLE SPEED OF STEP SPEEDIDX OF THE SELECTED RANGE (OF A ONE-SPEED RANGE, SPEEDIDX IS ITS
     ''' POSITION) FOR SIZE MDIDX, OR -1 WHEN THE SERIES HAS NO SUCH SPEED. THE M3/H RANGE TAKES THE
-    ''' SPEED WITH THE LEAST AIR FLOW NOT BELOW INP().M3H (AIRFLOWS_*_ECM MUST HAVE RUN).
+    ''' SPEED WITH THE LEAST AIR FLOW NOT BELOW INP().M3H (AIRFLOWS_*_ECM FILLS THE FLOWS OF MDIDX).
     ''' </summary>
     Public Function ActualSpeed_From_ActualSpeedIdx(ByVal FanType As Short, ByVal SpeedIdx As Short) As Short
         Dim r As Short = Selected_Speed_Range, sp As Short = -1, k As Short, q() As Single = Nothing
         If r = InpPosSpeed_m3h Then
-            If FanType = 9 Then q = CRS_ECM_AirFlow
-            If FanType = 24 Then q = CRSL_ECM_AirFlow
-            If FanType = 25 Then q = MTL_ECM_AirFlow
+            If FanType = 9 Then AirFlows_SLIM_ECM() : q = CRS_ECM_AirFlow
+            If FanType = 24 Then AirFlows_CRSL_ECM() : q = CRSL_ECM_AirFlow
+            If FanType = 25 Then AirFlows_MTL_ECM() : q = MTL_ECM_AirFlow
             For k = 1 To UBound(q)
                 If q(k) >= inp(ActualPos).m3h AndAlso (sp < 0 OrElse q(k) < q(sp)) Then sp = k
             Next

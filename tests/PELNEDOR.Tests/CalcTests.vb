@@ -108,6 +108,9 @@ Public Class CalcTests
             Dim Speed = Enumerable.Range(1, UBound(m3h_CRSL_ECM, 2)).Where(Function(s) Flow(s) >= 500).OrderBy(Flow).First
             Assert.Equal(GiveSpeedNameToCalcGrid2_ALL(24, Speed), Txts(CCols.Speed, k))
         Next
+        ' THE OFFER SETS THE SIZE OF THE CHOSEN ROW (THE FIRST) AND NAMES ITS SPEED, NOT THE LAST SIZE'S.
+        mdIdx = Values_From_Calc(ymin).md
+        Assert.Equal(Txts(CCols.Speed, ymin), GiveSpeedNameToCalcGrid2_ALL(24, ActualSpeed_From_ActualSpeedIdx(24, InpPosSpeed_m3h)))
     End Sub
 
     <Fact>
