@@ -57,6 +57,7 @@ Partial Class START
         NotDLL.My_Settings.TextField = Actual_Texts_Field
         CreateLangFile()
         OpenFrames()
+        ReadAccessoryTable()
         ReadTexts()
     End Sub
 

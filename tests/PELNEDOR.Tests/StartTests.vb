@@ -39,13 +39,17 @@ Public Class StartTests
                     F.CmdLang.PerformClick()
                     Assert.Equal(CInt(Texts_Field(i)), CInt(NotDLL.My_Settings.TextField))
                     Assert.All({F.LblTitle, F.CmdNew, F.CmdOpen, F.CmdLang, F.Cmd_EXIT}, Sub(c) Assert.NotEqual("", c.Text))
-                    If Name = "Italian" Then Assert.Equal("Nuova selezione", F.CmdNew.Text)
+                    If Name = "Italian" Then
+                        Assert.Equal("Nuova selezione", F.CmdNew.Text)
+                        Assert.Contains("Kit valvola 2 vie con attuatore termoelettrico, 2 tubi", AccLins.Select(Function(a) a.DESCR))
+                    End If
                 Next
             End Using
         Finally
             ProgramData.UseLanguage("EN")
             CreateLangFile()
             OpenFrames()
+            ReadAccessoryTable()
         End Try
     End Sub
 
