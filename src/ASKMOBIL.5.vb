@@ -52,7 +52,7 @@ Partial Friend Class AskMobil
         ' Shown codes above 100 skip the permission check. Otherwise a type that is not permitted
         ' falls back to the first permitted one in 1 to 25. If none is permitted, FanType is left
         ' unchanged.
-        If Shown_FanTypes_Codes(inp(ActualPos).FanType) > 100 Then
+        If inp(ActualPos).FanType > 100 Then
 
         ElseIf Not PermittedFantypes(inp(ActualPos).FanType) Then
 
@@ -605,7 +605,7 @@ Partial Friend Class AskMobil
             lst(idxNumOfCoils).SelectedIndex = 0 : inp(ActualPos).NumOfCoils = 1
             lst(idxNumOfCoils).Enabled = False
             Me.ChkQualiFun()
-            lst(idxEsecuz).Enabled = True
+            If idxEsecuz >= 0 Then lst(idxEsecuz).Enabled = True
             lst(idxGlycolDat).Enabled = True
         ElseIf IS_CRR() Then
             lst(idxNumOfCoils).Enabled = True
