@@ -84,6 +84,7 @@ Public Class AccGrgAll
             ' Rows start hidden here to match the one-series view, which is the initial state with
             ' OneSeries disabled.
             If InStr(s, "not for series", CompareMethod.Text) > 0 Then g.Rows(j).Visible = False
+            g.Rows(j).Cells(WhyNotCol).Tag = s
 
             If s = "OK" Then
                 g.Rows(j).Cells(OkCol).Value = s
@@ -149,9 +150,9 @@ Public Class AccGrgAll
         Dim i As Integer
         Dim s As String
         For i = 0 To g.Rows.Count - 1
-            ' This relies on the same "not for series" text that FillText writes into WhyNotCol.
-            ' Rows left empty because they were "OK" never match, so they stay visible.
-            s = g.Rows(i).Cells(WhyNotCol).Value
+            ' This relies on the same "not for series" text that FillText keeps in the WhyNotCol Tag.
+            ' Rows whose reason was "OK" never match, so they stay visible.
+            s = g.Rows(i).Cells(WhyNotCol).Tag
             If InStr(s, "not for series", CompareMethod.Text) > 0 Then g.Rows(i).Visible = False
         Next
         All_Series.Enabled = True
