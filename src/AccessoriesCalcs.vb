@@ -431,9 +431,9 @@ Module AccessoriesCalcs
                         ' skipped.
                         If MaxSize_IN_Table >= 0 Then
                             Why_Not = "not for 2T size " & MaxSize_IN_Table
-                            ' This is a plain substring search of the size text in the list. For
-                            ' example, size 3 is found in "1 2 3 4".
-                            If InStr(s_2T_versions, Trim(Format(MaxSize_IN_Table))) < 1 Then
+                            ' The size text must match a whole space-separated token of the list.
+                            ' For example, size 3 is found in "1 2 3 4".
+                            If InStr(" " & s_2T_versions & " ", " " & Trim(Format(MaxSize_IN_Table)) & " ") < 1 Then
                                 SW_SELECTED = False
                                 AddWhy_Not()
                             End If
@@ -442,7 +442,7 @@ Module AccessoriesCalcs
                     ElseIf inp(ActualPos).NumOfCoils = 2 Then ' 4T
                         If MaxSize_IN_Table >= 0 Then
                             Why_Not = "not for 4T size " & MaxSize_IN_Table
-                            If InStr(s_4T_versions, Trim(Format(MaxSize_IN_Table))) < 1 Then
+                            If InStr(" " & s_4T_versions & " ", " " & Trim(Format(MaxSize_IN_Table)) & " ") < 1 Then
                                 SW_SELECTED = False
                                 AddWhy_Not()
                             End If
