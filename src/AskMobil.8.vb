@@ -686,12 +686,13 @@ Partial Class AskMobil
 			Dim tf As System.Windows.Forms.TextFormatFlags = (System.Windows.Forms.TextFormatFlags.EndEllipsis)
 			System.Windows.Forms.TextRenderer.DrawText(e.Graphics, s, e.Font, e.Bounds, e.ForeColor, tf)
 		Else
-			e.Graphics.DrawRectangle(New System.Drawing.Pen(Color.Black, 1), e.Bounds)
-			
-			Dim sf As Drawing.StringFormat = New Drawing.StringFormat()
-			sf.LineAlignment = Drawing.StringAlignment.Center
-			sf.Alignment = Drawing.StringAlignment.Near
-			e.Graphics.DrawString(s, e.Font, New Drawing.SolidBrush(e.ForeColor), Rectangle.Inflate(e.Bounds, -6, 0), sf)
+			Using pn As New System.Drawing.Pen(Color.Black, 1), br As New Drawing.SolidBrush(e.ForeColor), sf As New Drawing.StringFormat()
+				e.Graphics.DrawRectangle(pn, e.Bounds)
+				
+				sf.LineAlignment = Drawing.StringAlignment.Center
+				sf.Alignment = Drawing.StringAlignment.Near
+				e.Graphics.DrawString(s, e.Font, br, Rectangle.Inflate(e.Bounds, -6, 0), sf)
+			End Using
 			
 		End If
 		
