@@ -79,6 +79,7 @@ Module CALC_0
         If InStr(Command(), "<APPL=0>", CompareMethod.Text) Then CalcH2OApplicazione = 0
 
         'CAMBIO BATTERIA A RIF.PERFORMANCE (0) o H2O echangers (1,2)
+        CalcH2O_Batt_ec = 0
         If IS_ATLAS() Or IS_ATLAS_ECM() Then
             CalcH2O_Batt_ec = 2
         End If
@@ -92,8 +93,8 @@ Module CALC_0
         If IS_CFF_ECM() Then CalcH2O_Batt_ec = 0
         If IS_SK() Or IS_SKECM() Or IS_SKJECM() Or IS_CVP() Or IS_CVP_ECM() Or IS_CRR_ECM() Then CalcH2O_Batt_ec = 0
         If IS_MTL_ECM() Or IS_MTL() Then CalcH2O_Batt_ec = 0
-        ' CalcH2O_Batt_ec is never reset at the start. A family matched by none of the tests keeps
-        ' the value from the previous call.
+        ' CalcH2O_Batt_ec is reset to 0 at the start. A family matched by none of the tests uses
+        ' that value.
         If InStr(Command(), "<CROSS=0>", CompareMethod.Text) Then
             CalcH2O_Batt_ec = 0
         End If
@@ -165,11 +166,11 @@ Module CALC_0
         Do
             i = i + 1
             COIL_PERFORMANCE_CALC_WithFixedRows()
+            ' Stops when the drop is within 1% of IDPW, or after five passes, since i starts at 0.
+            If (Abs(dpw - IDPW) / IDPW < 0.01) Or (i > 4) Then Exit Do
             ' Flow is scaled by the pressure-drop ratio to the power 1/1.8. If dpw is twice IDPW,
             ' QW is multiplied by 0.5^0.556, about 0.68.
             QW = QW * (IDPW / dpw) ^ 0.5555555555555556
-            ' Stops when the drop is within 1% of IDPW, or after five passes, since i starts at 0.
-            If (Abs(dpw - IDPW) / IDPW < 0.01) Or (i > 4) Then Exit Do
         Loop
 
     End Sub
