@@ -229,9 +229,8 @@ Partial Module COILS_ARI41067Mdl_2012
 
         ARI.Dati.FC = Format(InData.FC, ".000")
 
-        ' The format depends on the value CoeffPrezzo held before this call, not on the new
-        ' factor.
-        If Val(ARI.Dati.CoeffPrezzo) > 99 Then
+        ' The format depends on the new factor.
+        If InData.PriceFactorP40 > 99 Then
             ARI.Dati.CoeffPrezzo = Format(InData.PriceFactorP40, "0")
         Else
             ARI.Dati.CoeffPrezzo = Format(InData.PriceFactorP40, "0.000")
