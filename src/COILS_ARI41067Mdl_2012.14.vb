@@ -18,6 +18,7 @@ Partial Module COILS_ARI41067Mdl_2012
             Call HeatingDTM()
             Call HeatingRowsCycle()
             Call ChkMaxRows()
+            If Left(ARI.ErMesg, 1) <> " " Then Exit Sub
             If ARI.IsSprayCoil Then ARI.AirT2 = ARI.T2_Leaving_dry_bulb
             If ARI.IsSprayCoil Then
             Else
@@ -86,7 +87,7 @@ Partial Module COILS_ARI41067Mdl_2012
         For i = ARI.FinSpcs.IDX1 + 1 To ARI.FinSpcs.IDX2
             II = i - ARI.FinSpcs.IDX1
             ' The first entry with a lower price wins; equal prices keep the earlier one.
-            If ARI.Solution(II).Prezzo < ARI.Solution(k).Prezzo Then k = II
+            If ARI.Solution(II).Prezzo <> 0.0 AndAlso (ARI.Solution(k).Prezzo = 0.0 OrElse ARI.Solution(II).Prezzo < ARI.Solution(k).Prezzo) Then k = II
         Next
         If k Then ARI.Solution(0) = ARI.Solution(k)
         ' Only Solution(0) is left as the result.
