@@ -395,7 +395,7 @@ Partial Module COILS_ARI41067Mdl_2012
         ElseIf ARI.ExecAriCalc = 0 Then
             ARI.NrReq = ARI.NR * ARI.ReqPowerKcalh / ARI.CalcPower
         End If
-        If ARI.HalfRow Then ARI.NrReq = ARI.NrReq / 2
+        If ARI.HalfRow And ARI.CalcPower > 0.000001 Then ARI.NrReq = ARI.NrReq / 2
 
         'stored required information
         ARI.T2Reqrd = ARI.AirT2
