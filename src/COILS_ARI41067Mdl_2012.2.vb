@@ -57,6 +57,7 @@ Fine1:
         If ARI.CATALOGO Then
             ARI.VW = 1.2192
             ARI.NC = ARI.WW / ao / ARI.VW
+            ARI.AIX = ao * ARI.NC / 1000000
             GoTo Fine
         End If
         If ARI.FreoNum = 0 Then
