@@ -215,6 +215,8 @@ Partial Module COILS_ARI41067Mdl_2012
                 ARI.HB = ARI.H2
                 ARI.BAGN = "DRY"
                 ARI.TWB = ARI.TW1
+            Else
+                ARI.TWB = ARI.TW2 - ARI.y * (ARI.h1 - ARI.HB)
             End If
 
             'CONDENSATE HEADER
