@@ -214,6 +214,8 @@ Partial Module COILS_ARI41067Mdl_2012
             ' taking a log.
             If MeanH2OAIR <= 0 Or MeanAIRH2O <= 0.0 Then
                 ARI.DTM = 0
+            ElseIf MeanAIRH2O = MeanH2OAIR Then
+                ARI.DTM = MeanH2OAIR
             Else
                 ' Example: differences 20 and 10 give -10/ln(0.5) ≈ 14.4.
                 ARI.DTM = (MeanAIRH2O - MeanH2OAIR) / Math.Log(MeanAIRH2O / MeanH2OAIR)
@@ -293,7 +295,7 @@ Partial Module COILS_ARI41067Mdl_2012
             Next j
             ' If no step advanced, the search restarts 10 degrees lower, up to five times.
             If ARI.T2wb_Leaving_Air_Wet_Bulb > twStart Then Exit For
-            twStart = twStart - 10.0
+            If i < 5 Then twStart = twStart - 10.0
         Next i
 
         ' A result still equal to twStart means no step was ever accepted.
