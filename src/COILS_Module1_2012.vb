@@ -222,6 +222,7 @@ Module COILS_Module1_2012
             MaxC = LOF(4) / Len(ARI.Dati) + 1
             If CNUM < 1 Or CNUM >= MaxC Then
                 ARI.ErMesg = "Wrong calculation number"
+                FileClose(4)
                 Exit Sub
             End If
             FileGet(4, ARI.Dati, CNUM)
