@@ -442,9 +442,9 @@ Module COILS_New_Coil_Main
         FTYPE = inp(ActualPos).FanType
         Local_Level1 = inp(ActualPos).NumOfCoils
 
-        ' From here on a runtime error does not stop the routine. The failing statement is skipped
-        ' and execution continues, so outputs may be left from a partial calculation.
-        On Error Resume Next
+        ' From here on a runtime error stops the routine. OutData.er carries the error text and
+        ' P and PSE end at 0.
+        On Error GoTo COIL_CALC_Err
         'GARLAVIA CHECK
         If Fun = 1 Then ' Utilizzato per trattare I coil di raffreddamento e quelli di riscaldamento
             ' For Fun = 1 the humidity is forced to 0, so air density below uses dry air.
@@ -675,6 +675,12 @@ Module COILS_New_Coil_Main
         LeavingAirTemp = OutData.t2
         ' Example: 1100 from ARI gives 1000 g/h.
         Condensed_water = ARI.Condensed_water / 1.1 ' Condensed Water (g/h)
+        Exit Sub
+
+COIL_CALC_Err:
+        OutData.er = Err.Description
+        P = 0
+        PSE = 0
 
     End Sub
 
