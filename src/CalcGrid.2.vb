@@ -62,13 +62,14 @@ Partial Class CalcGrid
 
         Dim XBuffer As Byte()
         Using mstream As New MemoryStream()
-            My_Bitmap0.Save(mstream, System.Drawing.Imaging.ImageFormat.Bmp)
+            My_Bitmap0.Save(mstream, System.Drawing.Imaging.ImageFormat.Png)
             mstream.Close()
             ' MemoryStream.ToArray still returns the contents after Close, so closing first does
             ' not lose the data.
             XBuffer = mstream.ToArray()
         End Using
 
+        My_Bitmap0.Dispose()
         SL_Pict = New SLPicture(XBuffer, ImagePartType.Png)
 
         SL_Pict.SetPosition(1, 1)
@@ -130,6 +131,8 @@ Partial Class CalcGrid
         File_Path = Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "LOGO.jpg")
 
         ven.Save(File_Path, System.Drawing.Imaging.ImageFormat.Jpeg)
+        ven.Dispose()
+        stream.Dispose()
 
     End Sub
 
