@@ -52,10 +52,10 @@ Public Class CalcGrid_DPW_Chart
     Private AxisX_min_pix As Single, AxisX_max_pix As Single
     Private AxisY_min_pix As Single, AxisY_max_pix As Single
     ''' <summary>
-    ''' The outer bound of 20 means pixel positions can be held for at most 21 series (indices
-    ''' 0..20). Paint fills this again on every repaint.
+    ''' The outer bound of 30 means pixel positions can be held for at most 31 series (indices
+    ''' 0..30). Paint fills this again on every repaint.
     ''' </summary>
-    Private Data_Points_pix(20)() As PointF
+    Private Data_Points_pix(30)() As PointF
 
     ' GRIGLIA 1
     Private grid_x_pix() As Single, gridx_count As Integer
@@ -210,6 +210,7 @@ Public Class CalcGrid_DPW_Chart
                 For intix = 0 To nofpt
                     CHRT.Series(idx).Points.AddXY(gpath.PathPoints(intix).X, gpath.PathPoints(intix).Y)
                 Next
+                mx.Dispose() : gpath.Dispose()
             Next
             For idx = 0 To CHRT.Series.Count - 1
                 ' The colour follows the type's position in coil_Types: 0 is blue, 1 is black, 2
