@@ -227,6 +227,8 @@ Public Class Calc_Grid_Chart
                 For path_Count = 0 To gP.PathPoints.Length - 1
                     CHRT.Series(pl).Points.AddXY(gP.PathPoints(path_Count).X, gP.PathPoints(path_Count).Y)
                 Next
+                X_Mtrx.Dispose()
+                gP.Dispose()
             Next
 
             For pl = 0 To CHRT.Series.Count - 1
@@ -1161,13 +1163,14 @@ Public Class Calc_Grid_Chart
                 CHRT_Motor_W.Paint, CHRT_Noise_Rating.Paint, CHRT_Lp_dBa.Paint, CHRT_Sensible_W.Paint
         Try
             Dim ch As Chart = DirectCast(sender, Chart)
-            Dim sf As New StringFormat()
-            sf.LineAlignment = StringAlignment.Center
-            sf.Alignment = StringAlignment.Center
+            Using sf As New StringFormat()
+                sf.LineAlignment = StringAlignment.Center
+                sf.Alignment = StringAlignment.Center
 
-            Dim rectangle As New RectangleF(0, 0, ch.ClientSize.Width, 32)
-            e.Graphics.DrawString(Me.Text, Me.Font, _
-                Brushes.DarkBlue, rectangle, sf)
+                Dim rectangle As New RectangleF(0, 0, ch.ClientSize.Width, 32)
+                e.Graphics.DrawString(Me.Text, Me.Font, _
+                    Brushes.DarkBlue, rectangle, sf)
+            End Using
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
