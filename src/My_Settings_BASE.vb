@@ -712,9 +712,9 @@ Public Class My_Settings_BASE
                 _set.SetValue(My_Settings, Setting_value, Nothing)
             End If
         Catch ex As Exception
-            ' After a failed conversion, the property is given the string "1". If that assignment
-            ' also fails, the exception is not caught here and reaches the caller's Catch.
-            _set.SetValue(My_Settings, "1", Nothing)
+            ' After a failed conversion, the property is given "1" converted to its own type. If that
+            ' assignment also fails, the exception is not caught here and reaches the caller's Catch.
+            _set.SetValue(My_Settings, Convert.ChangeType("1", _set.PropertyType), Nothing)
         End Try
     End Sub
 

@@ -63,6 +63,17 @@ Public Class StartTests
         NotDLL.My_Settings.Load()
         Assert.Equal(2, CInt(NotDLL.My_Settings.TextField))
         Assert.Equal("/tmp/garrerel-projects", NotDLL.My_Settings.PercorsoArchiviazioneProgetti)
+        ' A number edited by hand into text that does not convert reads as 1, and the settings
+        ' after it still load.
+        NotDLL.My_Settings.CURRENCY_CODE = 1
+        NotDLL.My_Settings.Save()
+        Dim Config = FileIO.SpecialDirectories.CurrentUserApplicationData & "/PELNEDOR.exe/CONFIG.XML"
+        IO.File.WriteAllText(Config, Text.RegularExpressions.Regex.Replace(IO.File.ReadAllText(Config), "(<name>TextField</name>\s*<value>)2<", "${1}two<"))
+        NotDLL.My_Settings.Load_Defaults()
+        NotDLL.My_Settings.Load()
+        Assert.Equal(1, CInt(NotDLL.My_Settings.TextField))
+        Assert.Equal(1, NotDLL.My_Settings.CURRENCY_CODE)
+        NotDLL.My_Settings.CURRENCY_CODE = 0
         NotDLL.My_Settings.TextField = 1
         NotDLL.My_Settings.PercorsoArchiviazioneProgetti = Kept
         NotDLL.My_Settings.Save()
