@@ -3,7 +3,7 @@ Option Compare Text
 Module PrintUsing
     Private V As Object
     Private n, k, i, j, Posz, fin, inz, Lun As Int16
-    Private f, a, b As String
+    Private f, a, b, msk As String
 
     Public Function USING_(ByVal FormString As String, Optional ByVal V1 As Object = Nothing,
                            Optional ByVal v2 As Object = Nothing,
@@ -48,6 +48,7 @@ Module PrintUsing
         If IsNothing(v3) Then n = 2
         If IsNothing(v2) Then n = 1
         f = FormString                              'String to modify
+        msk = FormString                            'Same line with inserted text blanked, used for searches
         ' Strings fill the leftmost text field and other values the leftmost numeric field, so
         ' each kind keeps its own order. Filling overwrites the field's markers, which lets the
         ' next search find the following field.
@@ -75,8 +76,8 @@ Module PrintUsing
             'If information type its a string 
             If VarType(V) = VariantType.String Then
 
-                inz = InStr(f, "\")                 'Find duplicator
-                fin = InStr(f, "!")                 'Find end constant field
+                inz = InStr(msk, "\")               'Find duplicator
+                fin = InStr(msk, "!")               'Find end constant field
                 If inz < 1 And fin < 1 Then Continue For    'Can't find, continue
                 'Let's see what comes before
                 If fin > 0 And fin < inz Then       'First Find end
@@ -84,38 +85,39 @@ Module PrintUsing
                 ElseIf inz = 0 Then                 'There is no duplicator
                     inz = fin
                 Else
-                    fin = InStr(inz + 1, f, "\")    'Find end field
+                    fin = InStr(inz + 1, msk, "\")  'Find end field
                     If fin < 1 Then fin = inz
                 End If
                 ' With "\" at 3 and the closing "\" at 7, Lun is 5, markers included.
                 Lun = (fin - inz) + 1               'Calculate length of field to modify
                 ' "\*" is free-length: the field becomes the trimmed text, so the line length
                 ' changes.
-                If Mid(f, inz, 2) = "\*" Then f = Left(f, inz - 1) & RTrim(V) & Mid(f, fin + 1) : Continue For
+                If Mid(msk, inz, 2) = "\*" Then f = Left(f, inz - 1) & RTrim(V) & Mid(f, fin + 1) : msk = Left(msk, inz - 1) & Space(Len(RTrim(V))) & Mid(msk, fin + 1) : Continue For
                 a = Space(Lun)
                 ' Pads with spaces or cuts to exactly Lun characters, keeping the line length.
                 a = LSet(V, Len(a))                 'Left justify
                 Mid(f, inz) = a                     'Overwrite text
+                Mid(msk, inz) = Space(Lun)
 
                 'If information type its numeric 
             Else
                 'Data of non-string type
-                inz = InStr(f, "#")                 'Find initial field for replacement
+                inz = InStr(msk, "#")               'Find initial field for replacement
                 If inz < 1 Then Continue For        'Can't find, continue
                 If inz > 1 Then
                     Posz = inz - 1
-                    If Mid(f, Posz, 1) = "+" Then inz = Posz     'Take in account the + and - sign
+                    If Mid(msk, Posz, 1) = "+" Then inz = Posz     'Take in account the + and - sign
                 End If
                 fin = inz                           'If assigned the final point to the Initial
                 'Look for last character 
-                For Posz = inz + 1 To Len(f)
-                    a = Mid(f, Posz, 1)
+                For Posz = inz + 1 To Len(msk)
+                    a = Mid(msk, Posz, 1)
                     If Not (a = "#" Or a = "." Or a = "0" Or a = ",") Then Exit For
                     fin = Posz
                 Next
 
                 'IF THERE IS A DECIMAL NUMBER , ..._+<.##> 
-                If Mid(f, fin, 1) = "," Then fin = fin - 1
+                If Mid(msk, fin, 1) = "," Then fin = fin - 1
                 Lun = (fin - inz) + 1
                 b = Mid(f, inz, Lun)
 
@@ -136,6 +138,7 @@ Module PrintUsing
                 ' Right-justified; a result longer than Lun keeps its leftmost Lun characters.
                 a = RSet(Format(V, b), Len(a))
                 Mid(f, inz) = a                     'Overwrite text
+                Mid(msk, inz) = Space(Lun)
 
             End If
 
@@ -143,8 +146,8 @@ Module PrintUsing
         Next i
         'Clear the underscore in the string
         Do
-            i = InStr(f, "_")
-            If i > 0 Then f = Left(f, i - 1) & Mid(f, i + 1) Else Exit Do
+            i = InStr(msk, "_")
+            If i > 0 Then f = Left(f, i - 1) & Mid(f, i + 1) : msk = Left(msk, i - 1) & Mid(msk, i + 1) Else Exit Do
         Loop
         Return f
     End Function
