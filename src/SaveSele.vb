@@ -42,9 +42,9 @@ Module SaveSele
             If Values_From_Calc(ctr).ActualSpeedIdx_of_Calc2 > inp(ActualPos).LastSpeed_FILLED Then inp(ActualPos).LastSpeed_FILLED = Values_From_Calc(ctr).ActualSpeedIdx_of_Calc2
         Next ctr
         ' Column of the chosen speed counted from the first filled speed rather than the first
-        ' catalogue speed. For example, Progressive_of_Speed 3, FirstSpeed 2 and FirstSpeed_FILLED
-        ' 1 give column 3 - (2 - 1) = 2.
-        inp(ActualPos).SELECTED_SPEED_COLUMN = Values_From_Calc(yPrimFun).Progressive_of_Speed - (inp(ActualPos).FirstSpeed - inp(ActualPos).FirstSpeed_FILLED)
+        ' catalogue speed. For example, Progressive_of_Speed 3, FirstSpeed 1 and FirstSpeed_FILLED
+        ' 2 give column 3 - (2 - 1) = 2.
+        inp(ActualPos).SELECTED_SPEED_COLUMN = Values_From_Calc(yPrimFun).Progressive_of_Speed - (inp(ActualPos).FirstSpeed_FILLED - inp(ActualPos).FirstSpeed)
 
         ' Standard 3- and 5-speed ranges, all speeds, ResaMax = -3, and the 1 to 10 V range all
         ' save every speed. Any other range saves only the selected speed.
