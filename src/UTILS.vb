@@ -361,6 +361,8 @@ Module Utils
                     isCDROM = 0
                     WORKINGDISK = ""
                     Err.Clear()
+                    FileClose(1)
+                    File.Delete("aaa.bas")
                     Exit Sub
                 End If
             End If
@@ -523,7 +525,7 @@ Module Utils
             i = i + 1
             Texts_Field(i) = 65     'german
             LangNamesShown(i) = "German"
-            LangNamesCode(i) = "EN"
+            LangNamesCode(i) = "GE"
             Texts_Field_ALT(i) = 3
 
         ElseIf IsUser("ZENVORO") Then
@@ -2196,8 +2198,8 @@ Skip_N_Models:  'continue
                         End If
                         If IS_CRSL() Or IS_CRSL_ECM() Then
                             Dim CRSType As Integer
-                            Dim Filt As Integer = inp(ActualPos).Filter
-                            Dim S As Integer = inp(ActualPos).Connection_Side
+                            Dim Filt As Integer = IIf(inp(ActualPos).Filter > 0, 1, 0)
+                            Dim S As Integer = IIf(inp(ActualPos).Connection_Side > 0, 1, 0)
                             If IS_CRSL() Then CRSType = 0 Else CRSType = 1
                             ModelName = MELREMEX_CRSL_MODELS(CRSType, FORO - 1, CoilType - 1, Filt, S)
                         End If
