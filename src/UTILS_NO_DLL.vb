@@ -28,6 +28,7 @@ Module UTILS_NO_DLL
     ' band (rows 0-20) is painted over it; the two-row overlap hides the seam.
     Dim r As Rectangle = New Rectangle(0, mid - d, W, mid + d)
     g.FillRectangle(lgb, r)
+    lgb.Dispose()
 
     p1 = New Point(0, 0)
     p2 = New Point(0, mid + d)
@@ -35,11 +36,13 @@ Module UTILS_NO_DLL
 
     r = New Rectangle(0, 0, W, mid + d)
     g.FillRectangle(lgb, r)
+    lgb.Dispose()
 
     ' Width and height are reduced by one so the 1-pixel border stays inside the painted area.
     r = New Rectangle(0, 0, W - 1, H - 1)
     Dim pen As Pen = New Pen(Color.Cyan, 1)
     g.DrawRectangle(pen, r)
+    pen.Dispose()
 
     If AddTitle Then
 
@@ -51,6 +54,8 @@ Module UTILS_NO_DLL
       Dim yy As Single = CSng((H - f.Height) / 2)   'al centro!
       Dim pt As New PointF(40, yy)
       g.DrawString(s, f, b, pt)
+      f.Dispose()
+      b.Dispose()
 
     End If
 
@@ -74,16 +79,19 @@ Module UTILS_NO_DLL
     Dim r As Rectangle = New Rectangle(CInt(W / 2 - 1), 0, CInt(W / 2 + 1), H)
     g.FillRectangle(lgb, r)
 
+    lgb.Dispose()
     p1 = New Point(0, 0)   '2
     p2 = New Point(CInt(W / 2 + 1), 0)
     lgb = New LinearGradientBrush(p1, p2, c1, c2)
 
     r = New Rectangle(0, 0, CInt(W / 2 + 1), H)
     g.FillRectangle(lgb, r)
+    lgb.Dispose()
 
     r = New Rectangle(0, 0, W - 1, H - 1)
     Dim pen As Pen = New Pen(Color.Cyan, 1)
     g.DrawRectangle(pen, r)
+    pen.Dispose()
 
 
   End Sub '1 BackGradient
@@ -103,6 +111,7 @@ Module UTILS_NO_DLL
     ' WITH NO VIEWER FOR THE TYPE (UNDER MONO: NO XDG-OPEN) THE FILE STAYS AS WRITTEN.
     Try
       P.Start()
+      P.Dispose()
     Catch ex As Exception
     End Try
     System.Windows.Forms.Application.DoEvents()
