@@ -68,12 +68,12 @@ Module WTAB_ACSRY
 
             ' Slot = INTERNAL_CODE - 2, e.g. code 5 goes to slot 3; codes of 2 or less,
             ' non-numeric ones included, are dropped. Past the sheet's row count the array is
-            ' resized to end at the slot and a later duplicate replaces the earlier; within it the
+            ' grown to reach the slot and a later duplicate replaces the earlier; within it the
             ' first row with a code wins.
             AccPos = AccLin.INTERNAL_CODE - 2
 
             If AccPos > AcsryNumOfRec Then
-                ReDim Preserve AccLins(AccPos)
+                If AccPos > UBound(AccLins) Then ReDim Preserve AccLins(AccPos)
                 AccLins(AccPos) = AccLin
             Else
                 If AccPos >= 1 Then
