@@ -20,7 +20,7 @@ Module WTAB_ACSRY2
             GetFileAcsrySAB()
             ' <<<< INFLUENZATO DAL CODICE INTERNO dell'ACC !!!
             ACC_L_IDX = AccLin.INTERNAL_CODE - 2
-            If ACC_L_IDX > AcsryNumOfRec Then
+            If ACC_L_IDX > UBound(AccLins) Then
                 ReDim Preserve AccLins(ACC_L_IDX)
                 AccLins(ACC_L_IDX) = AccLin
             Else
