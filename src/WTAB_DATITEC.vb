@@ -1355,10 +1355,10 @@ Module WTAB_DATITEC
         CRC_ECM_standard_speed = (New Short() {0, 8, 4, 1})(speed)
     End Function
     ''' <summary>
-    ''' Maps speeds 1 to 5 to slots 8, 6, 4, 3 and 1.
+    ''' Maps speeds 1 to 5 to slots 8, 6, 5, 3 and 1.
     ''' </summary>
     Public Function CRC_ECM_standard_5_speed(ByVal speed As Integer) As Short
-        CRC_ECM_standard_5_speed = (New Short() {0, 8, 6, 4, 3, 1})(speed)
+        CRC_ECM_standard_5_speed = (New Short() {0, 8, 6, 5, 3, 1})(speed)
 
     End Function
 
@@ -2534,7 +2534,7 @@ Module WTAB_DATITEC
             For CoilIdx = 2 To 6
 
                 For SizeIdx = 1 To NC
-                    For SpeedIdx = 1 To 6
+                    For SpeedIdx = 2 - FcIdx To 7 - FcIdx
                         FC(FcTyp).SZ(SizeIdx).SP(SpeedIdx).dBa(CoilIdx) = FC(FcTyp).SZ(SizeIdx).SP(SpeedIdx).dBa(1)
                         FC(FcTyp).SZ(SizeIdx).SP(SpeedIdx).AirFlowReal(CoilIdx) = FC(FcTyp).SZ(SizeIdx).SP(SpeedIdx).AirFlowReal(1)
                         FC(FcTyp).SZ(SizeIdx).SP(SpeedIdx).AirFlow(CoilIdx) = FC(FcTyp).SZ(SizeIdx).SP(SpeedIdx).AirFlow(1)
