@@ -488,10 +488,9 @@ Partial Module WTAB_DATITEC2
             For CoilIdx = 2 To 6
 
                 For SizeIdx = 1 To Coilxmodel
-                    For SpeedIdx = 1 To 6
+                    For SpeedIdx = 2 - Idx To 7 - Idx
                         ' Coils 2-6 get the sound and airflow values of coil 1 for both families.
-                        ' Only speeds 1-6 are covered, so speed 0 of family 11 is filled for coil
-                        ' 1 alone.
+                        ' Family 6 covers speeds 1-6 and family 11 covers speeds 0-5.
                         FC(fantypidx).SZ(SizeIdx).SP(SpeedIdx).dBa(CoilIdx) = FC(fantypidx).SZ(SizeIdx).SP(SpeedIdx).dBa(1)
                         FC(fantypidx).SZ(SizeIdx).SP(SpeedIdx).AirFlowReal(CoilIdx) = FC(fantypidx).SZ(SizeIdx).SP(SpeedIdx).AirFlowReal(1)
                         FC(fantypidx).SZ(SizeIdx).SP(SpeedIdx).AirFlow(CoilIdx) = FC(fantypidx).SZ(SizeIdx).SP(SpeedIdx).AirFlow(1)
