@@ -594,6 +594,7 @@ Partial Module WTAB_DATITEC2
             Else
                 CRSL_max_col(SizeIdx) = max_col - 1
             End If
+            max_col = CRSL_max_col(SizeIdx)
 
 
             ' lettura aria m3h
