@@ -517,8 +517,8 @@ Partial Module WTAB_DATITEC2
         ReDim FAIR_SK_ACCESSORIES_USE_TABLE(2, 6, 2, 1, 2, 1, COLID_PREFIX_ACCESSORIES - COLID_HEATING_OUT)
 
         ' The first two rows are headers. Each "ACCESSORY CODE" row replaces the code list, so the
-        ' last one wins. "COMMENT LINE" rows are skipped, and every other row, blank ones
-        ' included, is stored as a model.
+        ' last one wins. "COMMENT LINE" rows and rows without a rows value, blank ones included,
+        ' are skipped; every other row is stored as a model.
         For iRow As Integer = FirstRowFordData To NLastRow
             CampoCOMMON_PARTIAL_CODE = Trim(XLS_tb(iRow)(COLID_CONTINUOUS_FIELD))
             If CampoCOMMON_PARTIAL_CODE = Testo2 Then
@@ -553,8 +553,9 @@ Partial Module WTAB_DATITEC2
                 NV = Val(Trim(XLS_tb(iRow)(COLID_COOLING_CFM)))
 
                 ' A rows value of 1 to 3 gives index 0 to 2; an empty cell gives -1, and the
-                ' stores below then raise an out-of-range error.
+                ' row is skipped.
                 CF = Val(Trim(XLS_tb(iRow)(COLID_COOLING_ROWS))) - 1
+                If CF < 0 Then Continue For
 
                 ' HO and VE are strings, converted to array indices where they are used.
                 HO = CStr(IIf(Trim(XLS_tb(iRow)(COLID_HEATING_ELE_HFF)) = "E", 0, 1))
