@@ -271,13 +271,13 @@ Partial Module vbvar
     '**************************************************
     Private Sub Xls_Apply_NUMBER_FORMAT(ByVal Cell1 As Object, Optional ByVal Decimals As Integer = 2)
         Dim dec As String
-        ' Decimals 2 gives "0.00" with Excel's own decimal separator; zero or less gives "0".
+        ' Decimals 2 gives "0.00" (NumberFormat always uses "." as decimal separator); zero or less gives "0".
         If Decimals <= 0 Then
             dec = "0"
         Else
             dec = Space(Decimals)
             dec = Replace(dec, " ", "0")
-            dec = "0" & ExcelDecimalSeparator() & dec
+            dec = "0." & dec
         End If
 
         ' Clear wipes the cell's value as well as its format, so this routine must always run

@@ -81,7 +81,7 @@ Partial Module vbvar
             ' The decimal format applies only to the third value when it is a Single, so
             ' quantities keep the default format.
             If i = 2 AndAlso TypeOf f1(2) Is Single Then
-                objRange.NumberFormat = "0" & ExcelDecimalSeparator() & "00"
+                objRange.NumberFormat = "0.00"
             End If
             objRange.Value = f1(i)
             If i = 0 Then
