@@ -107,71 +107,77 @@ Partial Module vbvar
             Exit Sub
         End If
 
-        XLS_StartExcel()
-
-        XLS_Define_Logo()
-        XLS_InsertLogo()
-        XLS_Define_Columns()
-
-        'salvataggio ActualPos corretto
         SaveActualPos = ActualPos
+        Try
+            XLS_StartExcel()
 
-        'con larghezza colonna descrizioni x 12
-        If IsUser("GARRINIX") Then
-            ' Column widths are scaled after XLS_Define_Columns, because they depend on the
-            ' per-user indexes.
-            objSheet.Columns(XlsDescrCol).ColumnWidth = objSheet.Columns(XlsDescrCol).ColumnWidth * 12
-        End If
-        'con larghezza colonna numeri codice (sigla) x 1.6
-        objSheet.Columns(XlsSiglaCol).ColumnWidth = objSheet.Columns(XlsSiglaCol).ColumnWidth * 1.6
+            XLS_Define_Logo()
+            XLS_InsertLogo()
+            XLS_Define_Columns()
 
-        XLS_Titolo()
-        XLS_PrintHeaderPrez()
+            'salvataggio ActualPos corretto
+            SaveActualPos = ActualPos
 
-        Tot_accessory_price = 0
-        Tot_accessory_Quant = 0
+            'con larghezza colonna descrizioni x 12
+            If IsUser("GARRINIX") Then
+                ' Column widths are scaled after XLS_Define_Columns, because they depend on the
+                ' per-user indexes.
+                objSheet.Columns(XlsDescrCol).ColumnWidth = objSheet.Columns(XlsDescrCol).ColumnWidth * 12
+            End If
+            'con larghezza colonna numeri codice (sigla) x 1.6
+            objSheet.Columns(XlsSiglaCol).ColumnWidth = objSheet.Columns(XlsSiglaCol).ColumnWidth * 1.6
 
-        ' Both arrays must hold at least 26 entries.
-        For i = 0 To 25
-            Tot_fancoil_price(i) = 0.0
-            Tot_fancoil_Quant(i) = 0
-        Next
+            XLS_Titolo()
+            XLS_PrintHeaderPrez()
 
-        ' The total formulas sum from the row after the header to the last row reached by the
-        ' position loop. No total may be written before XlsSumTo is taken.
-        XlsSumFrom = XlsRow + 1
-        For i = 1 To InOff.NumOfPositions
-            ActualPos = i
-            XLS_SetDataOfOnePos()
-            XLS_PrtPrez()
-        Next
-        XlsSumTo = XlsRow
+            Tot_accessory_price = 0
+            Tot_accessory_Quant = 0
 
-        ' GARRINIX gets no totals, summary or address block.
-        If IsUser("GARRINIX") Then
-            'senza right footer
-        Else
-            XlsTotalLine()
+            ' Both arrays must hold at least 26 entries.
+            For i = 0 To 25
+                Tot_fancoil_price(i) = 0.0
+                Tot_fancoil_Quant(i) = 0
+            Next
 
-            'La stampa del riepilogo è richiesta per Melremex
-            If IsUser("MELREMEX") Then
-                XlsSummaryTable()
+            ' The total formulas sum from the row after the header to the last row reached by the
+            ' position loop. No total may be written before XlsSumTo is taken.
+            XlsSumFrom = XlsRow + 1
+            For i = 1 To InOff.NumOfPositions
+                ActualPos = i
+                XLS_SetDataOfOnePos()
+                XLS_PrtPrez()
+            Next
+            XlsSumTo = XlsRow
+
+            ' GARRINIX gets no totals, summary or address block.
+            If IsUser("GARRINIX") Then
+                'senza right footer
+            Else
+                XlsTotalLine()
+
+                'La stampa del riepilogo è richiesta per Melremex
+                If IsUser("MELREMEX") Then
+                    XlsSummaryTable()
+                End If
+
+                XlsAddressLines()
             End If
 
-            XlsAddressLines()
-        End If
+        Finally
+            ' Excel is left open and visible for the user. Only this program's references are
+            ' released.
+            If objExcel IsNot Nothing Then
+                objExcel.Visible = True
+                objExcel.DisplayAlerts = True
+                objExcel.ScreenUpdating = True
+            End If
 
-        ' Excel is left open and visible for the user. Only this program's references are
-        ' released.
-        objExcel.Visible = True
-        objExcel.DisplayAlerts = True
-        objExcel.ScreenUpdating = True
-
-        objSheet = Nothing
-        objWorkbook = Nothing
-        objExcel = Nothing
-        MessageFilter.Revoke()
-        ActualPos = SaveActualPos
+            objSheet = Nothing
+            objWorkbook = Nothing
+            objExcel = Nothing
+            MessageFilter.Revoke()
+            ActualPos = SaveActualPos
+        End Try
 
     End Sub
 
@@ -321,6 +327,7 @@ Partial Module vbvar
             Case 3084 'Francese (Canada)
                 If Must_XcelLanguage <> 3 Then
                     Verify_XcelLanguage = 0
+                    Suggest_XcelLanguage = 3
                 End If
             Case 5132 'Francese (Lussemburgo)
                 Suggest_XcelLanguage = 3
@@ -558,7 +565,7 @@ Partial Module vbvar
 
         ' LinkToFile False with SaveWithDocument True embeds the picture, so the workbook does not
         ' need the logo file later. It is placed 60 points from the left and 10 from the top.
-        objSheet.Shapes.AddPicture(LOGO_FILE_PATH, False, True, 60, 10, XLS_LOGO_WIDTH, XLS_LOGO_HEIGHT)
+        objSheet.Shapes.AddPicture(IO.Path.GetFullPath(LOGO_FILE_PATH), False, True, 60, 10, XLS_LOGO_WIDTH, XLS_LOGO_HEIGHT)
 
     End Sub
 
