@@ -141,7 +141,10 @@ Partial Module vbvar
                 MsgBox("MISSING file for LOGO")
                 Exit Sub
             Else
-                originalImg = New Bitmap(st)
+                Using tmpImg As New Bitmap(st)
+                    originalImg = New Bitmap(tmpImg)
+                End Using
+                st.Dispose()
             End If
         Else
             originalImg = New Bitmap(LOGO_FILE_PATH)
@@ -153,13 +156,16 @@ Partial Module vbvar
         Dim res As New Bitmap(CInt(imgWidth), CInt(imgHeight))
         Dim g As Graphics = Graphics.FromImage(res)
         g.DrawImage(originalImg, 0, 0, res.Width + 1, res.Height + 1)
+        g.Dispose()
+        originalImg.Dispose()
         Dim b() As Byte
         Using ms As New IO.MemoryStream
             ' ToArray still returns the bytes of a closed MemoryStream.
-            res.Save(ms, System.Drawing.Imaging.ImageFormat.Bmp)
+            res.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
             ms.Close()
             b = ms.ToArray
         End Using
+        res.Dispose()
 
         Dim i As New SpreadsheetLight.Drawing.SLPicture(b, DocumentFormat.OpenXml.Packaging.ImagePartType.Png)
         ' The picture is anchored top left; rows after it start at XlsRow_after_logo.
