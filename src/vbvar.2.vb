@@ -100,6 +100,8 @@ Partial Module vbvar
             Dim bmpx As New Bitmap(strm)
             Fil_Name2 = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\DRAWING.jpg"
             bmpx.Save(Fil_Name2, System.Drawing.Imaging.ImageFormat.Jpeg)
+            bmpx.Dispose()
+            strm.Dispose()
         Else
             If Not System.IO.File.Exists(Fil_Name2) Then Exit Sub
         End If
@@ -240,6 +242,8 @@ Partial Module vbvar
                 ' unchanged.
                 PathFile = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\DRAWING.JPG"
                 bmpx.Save(PathFile, System.Drawing.Imaging.ImageFormat.Jpeg)
+                bmpx.Dispose()
+                strm.Dispose()
             End If
 
             MyHeader.Shapes.AddPicture(PathFile, False, True, 0, 0, HorzSize, VertSize)
