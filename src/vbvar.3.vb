@@ -51,6 +51,7 @@ Partial Module vbvar
         PT = PH - (ThisDocument.PageSetup.BottomMargin / 72.0F) - F
 
         If PT < 1 Then
+            Selection.InsertBreak(7)
         ElseIf PT < 2 Then
             Selection.InsertBreak(7)
         Else
