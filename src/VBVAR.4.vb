@@ -135,7 +135,7 @@ Partial Module vbvar
                 Row = Row + 1
                 tbl.Cell(Row, 1).Range.Text = F
                 For SpeedIdx = FIRST_POS_OF_SPEEDS_SAVED To LAST_POS_OF_SPEEDS_SAVED
-                    tbl.Cell(Row, SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED + 2).Range.Text = H_SPEED_NAME(SpeedIdx)
+                    tbl.Cell(Row, SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED + 2).Range.Text = Format(DecP(H_SPEED_NAME(SpeedIdx)), "0.0")
                 Next
             End If
 

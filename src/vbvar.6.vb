@@ -190,7 +190,7 @@ Partial Module vbvar
                 tbl.Cell(Lin1, ColNum).Range.Text = Lin3
 
                 For SpeedIdx = FIRST_POS_OF_SPEEDS_SAVED To LAST_POS_OF_SPEEDS_SAVED
-                    tbl.Cell(Lin1, (SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED) + 2).Range.Text = H_SPEED_NAME(SpeedIdx)
+                    tbl.Cell(Lin1, (SpeedIdx - FIRST_POS_OF_SPEEDS_SAVED) + 2).Range.Text = Format(DecP(H_SPEED_NAME(SpeedIdx)), "0.0")
                 Next 'SpeedIdx
             End If
         Else
