@@ -598,13 +598,13 @@ Partial Friend Class AskMobil
 
         With MTO_ACCESSORIES
 
-            Dim F6_Filter_Idx As Integer = 0
-            Dim F9_Filter_Idx As Integer = 1
+            Dim G3_Filter_Idx As Integer = 0
+            Dim F6_Filter_Idx As Integer = 1
             Dim Plenum_Idx As Integer = 2
             Dim Connex_Side_Idx As Integer = 3
 
+            Dim G3State As CheckState = .GetItemCheckState(G3_Filter_Idx)
             Dim F6State As CheckState = .GetItemCheckState(F6_Filter_Idx)
-            Dim F9State As CheckState = .GetItemCheckState(F9_Filter_Idx)
             Dim PlenState As CheckState = .GetItemCheckState(Plenum_Idx)
             Dim ConnexSideState As CheckState = CheckState.Unchecked
 
@@ -615,20 +615,20 @@ Partial Friend Class AskMobil
             jj = -1
             ' Items 0 and 1 exclude each other. jj is the partner item to uncheck when the clicked
             ' one becomes checked.
-            If e.Index = F6_Filter_Idx Then
-                jj = F9_Filter_Idx
-                F6State = e.NewValue
+            If e.Index = G3_Filter_Idx Then
+                jj = F6_Filter_Idx
+                G3State = e.NewValue
                 If e.NewValue = CheckState.Checked Then
-                    F9State = CheckState.Unchecked
+                    F6State = CheckState.Unchecked
                 End If
 
-            ElseIf e.Index = F9_Filter_Idx Then
-                jj = F6_Filter_Idx
-                F9State = e.NewValue
+            ElseIf e.Index = F6_Filter_Idx Then
+                jj = G3_Filter_Idx
+                F6State = e.NewValue
                 ' Checking item 1 is refused outright on MTL ECM units. On MTL units it needs a
                 ' Yes, and No is the default button. Both refusals reset CLICKSTOP before leaving.
                 If IS_MTL_ECM() Then
-                    If F9State = CheckState.Checked Then
+                    If F6State = CheckState.Checked Then
                         Dim ms As String
                         ms = "F6 filter not available for this unit"
                         MsgBox(ms)
@@ -637,7 +637,7 @@ Partial Friend Class AskMobil
                         Exit Sub
                     End If
                 ElseIf IS_MTL() Then
-                    If F9State = CheckState.Checked Then
+                    If F6State = CheckState.Checked Then
                         Dim s As String = ASKMOBIL_UTIL.s_2_4.FilterMesg1 & vbCr & ASKMOBIL_UTIL.s_2_4.FilterMesg2
                         If MsgBox(s, MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2) = MsgBoxResult.No Then
                             e.NewValue = CheckState.Unchecked
@@ -647,9 +647,9 @@ Partial Friend Class AskMobil
                     End If
                 End If
                 ' The value is read again because the prompt above may have replaced it.
-                F9State = e.NewValue
+                F6State = e.NewValue
                 If e.NewValue = CheckState.Checked Then
-                    F6State = CheckState.Unchecked
+                    G3State = CheckState.Unchecked
                 End If
 
             ElseIf e.Index = Connex_Side_Idx Then
@@ -683,9 +683,9 @@ Partial Friend Class AskMobil
 
             ' Filter is 1 if item 0 is checked, 2 if item 1 is checked, and 0 if neither is. Item
             ' 0 takes precedence.
-            If F6State = CheckState.Checked Then
+            If G3State = CheckState.Checked Then
                 i = 1
-            ElseIf F9State = CheckState.Checked Then
+            ElseIf F6State = CheckState.Checked Then
                 i = 2
             Else
                 i = 0
