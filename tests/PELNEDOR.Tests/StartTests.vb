@@ -1,5 +1,5 @@
 ''' <summary>
-''' The start (issue 3): the first screen with the workbook's texts, its buttons' keys for
+''' The start: the first screen with the workbook's texts, its buttons' keys for
 ''' MainProg, the language picker and the settings that keep the choice for the next start.
 ''' </summary>
 Public Class StartTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The embedded workbook SAB.xlsx (issue 4): what PRELIMDEF loads, and a bad check cell.
+''' The embedded workbook SAB.xlsx: what PRELIMDEF loads, and a bad check cell.
 ''' </summary>
 Public Class WorkbookTests
 
