@@ -50,9 +50,7 @@ Partial Module vbvar
         ' in margin and the cursor at 8.5 in leave 1.5 in, so a break is inserted.
         PT = PH - (ThisDocument.PageSetup.BottomMargin / 72.0F) - F
 
-        If PT < 1 Then
-            Selection.InsertBreak(7)
-        ElseIf PT < 2 Then
+        If PT < 2 Then
             Selection.InsertBreak(7)
         Else
             'OK
