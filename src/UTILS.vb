@@ -361,9 +361,6 @@ Module Utils
                     isCDROM = 0
                     WORKINGDISK = ""
                     Err.Clear()
-                    FileClose(1)
-                    File.Delete("aaa.bas")
-                    Exit Sub
                 End If
             End If
             FileClose(1)
