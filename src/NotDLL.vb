@@ -43,19 +43,20 @@ Module NotDLL
 	End Sub
 
 	''' <summary>
-	''' Everything from the first dot of the whole path, folders included, is replaced by the
-	''' extension for the current save mode. A second dot, or a dot at the very start, raises an
+	''' Everything from the first dot of the file name is replaced by the extension for the current
+	''' save mode; dots in folder names are kept. A dot at the very start of the name raises an
 	''' error.
 	''' </summary>
 	Public Function OpenArchDat() As String
 
 		Dim PROJ_ARCH As String = ProjArchiv
 
-		Dim str_pos As Short = InStr(PROJ_ARCH, ".", CompareMethod.Text)
+		Dim name_pos As Short = InStrRev(Replace(PROJ_ARCH, "/", "\"), "\") + 1
+		Dim str_pos As Short = InStr(name_pos, PROJ_ARCH, ".", CompareMethod.Text)
 
-		If str_pos > 1 Then PROJ_ARCH = Left(PROJ_ARCH, str_pos - 1)
+		If str_pos > name_pos Then PROJ_ARCH = Left(PROJ_ARCH, str_pos - 1)
 
-		str_pos = InStr(PROJ_ARCH, ".", CompareMethod.Text)
+		str_pos = InStr(name_pos, PROJ_ARCH, ".", CompareMethod.Text)
 
 		If File_Is_for_Save_PDF Then
 			PROJ_ARCH = PROJ_ARCH & ".pdf"

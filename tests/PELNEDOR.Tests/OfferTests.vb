@@ -228,7 +228,8 @@ Public Class OfferTests
 
     <Fact>
     Public Sub SavedProject_OpensAgainWithBothPositions()
-        Dim File = IO.Path.Combine(IO.Path.GetTempPath(), "offer-test-" & Guid.NewGuid.ToString("N") & ".vco")
+        ' A DOT IN THE FOLDER'S NAME IS KEPT.
+        Dim File = IO.Path.Combine(IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "offer.test-" & Guid.NewGuid.ToString("N"))).FullName, "offer.vco")
         ' THE DATE AS READCALCDATA SETS IT.
         InOff.Dat = Mid(DateString, 4, 3) + Left(DateString, 3) + Mid(DateString, 7)
         Dim Preview = Offer(), Before = Preview.Rich_Text.Text
