@@ -127,7 +127,6 @@ Partial Class AskMobil
                     If Required_versione_is_present Then
                         If No_checked = False Then
                             .Item(idd) = MyCheckedListBox.MyItemTypeEnum.Active
-                            .Items(idd) = "RE-ENABLED"
                         End If
                     Else
                     End If
