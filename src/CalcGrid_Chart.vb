@@ -46,7 +46,7 @@ Public Class CalcGrid_Chart
     ''' <summary>
     ''' Pixel points of each series, filled in PostPaint and read by the label drawing.
     ''' </summary>
-    Private Data_Points_pix(20)() As PointF
+    Private Data_Points_pix(30)() As PointF
 
     ' pixel coordinates of grid lines
     Private grid_x_pix() As Single
@@ -623,7 +623,7 @@ Public Class CalcGrid_Chart
                 Dim ser As Series = e_chrt.Series(Series_idx)
 
                 num_points = ser.Points.Count
-                ' Data_Points_pix holds rows 0 to 20, one per series.
+                ' Data_Points_pix holds rows 0 to 30, one per series, as the per-curve arrays do.
                 ReDim Data_Points_pix(Series_idx)(num_points - 1)
                 P_pix = Nothing
 

@@ -39,7 +39,7 @@ Public Class Calc_Grid_Chart
     Private AxisX_min_pix, AxisX_max_pix As Single
     Private AxisY_min_pix, AxisY_max_pix As Single
 
-    Private Data_Points_pix As PointF()() = New PointF(20)() {}
+    Private Data_Points_pix As PointF()() = New PointF(30)() {}
     Private grid_x_pix() As Single
     Private gridx_count As Integer
     Private grid_y_pix() As Single
