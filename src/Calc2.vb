@@ -779,6 +779,7 @@ Salta11:
             If ISDLL Then
                 a = "0.0"
                 Txts(CCols.Acquadm3s, NumOfRows) = Format(QW, a)
+                v = QW / F3600 'lps
             ElseIf Qw_lh Then
                 a = "0.0"
                 Txts(CCols.Acquadm3s, NumOfRows) = Format(QW, a)
